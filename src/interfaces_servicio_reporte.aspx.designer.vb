@@ -1,0 +1,4 @@
+Partial Public Class interfaces_servicio_reporte
+    Inherits FormularioASPX
+
+End Class
