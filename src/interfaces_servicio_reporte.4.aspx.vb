@@ -1,29 +1,6 @@
 Partial Public Class interfaces_servicio_reporte
     Inherits samm_web.FormularioASPX
 
-    ''' <summary> Tabla de tecnicos </summary>
-    Private Property a_dtt_tecnicos As DataTable
-
-    ''' <summary> Tabla de actividades </summary>
-    Private Property a_dtt_actividades As DataTable
-
-    ''' <summary> Valores anteriores </summary>
-    Private Property a_dtt_valoresAnte As DataTable
-
-    ''' <summary>
-    ''' Set only after a successful creation in s_crearreporte and s_crearreporteProgramacion.
-    ''' </summary>
-    Private Property a_int_id_reporte As Integer
-
-    ''' <summary>
-    ''' Comma-separated catalog ids. Only the whole-number pieces reach the query, through
-    ''' f_str_listaIds.
-    ''' </summary>
-    Private Property a_str_valoresIngre As String
-
-    ''' <summary> Equipo a probar </summary>
-    Private Property a_equ_equipo As capadatos.samm_datos.equ_equipo
-
 
 #Region "Servicio programado"
 

@@ -4,10 +4,6 @@ Imports samm_logica
 Partial Public Class interfaces_servicio_reporte
     Inherits FormularioASPX
 
-    Private Property a_dtt_actividades As DataTable
-    Private Property a_dtt_tiempos As DataTable
-    Private Property a_dtt_gastos As DataTable
-    Private Property a_dtt_fallas As DataTable
 
 
     Protected Sub grd_chequeo_RowDataBound(sender As Object, e As GridViewRowEventArgs) Handles grd_chequeo.RowDataBound

@@ -16,9 +16,6 @@ Partial Class interfaces_servicio_reporte
 
 #Region "campos"
 
-    Private Property a_bol_mostrarLista As Boolean
-    Private Property a_dtt_tecnicos As DataTable
-    Private Property a_bol_noexisteChequeo As Boolean
 
 #End Region
 
