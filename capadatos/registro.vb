@@ -50,8 +50,16 @@ Namespace samm_datos
                     l_cmd.Parameters.Add(l_par)
                 Next
                 Dim l_dtt As New DataTable()
+                ' Como un DataAdapter.Fill: sin las restricciones de las tablas de origen.
                 Using l_rdr As DbDataReader = l_cmd.ExecuteReader()
-                    l_dtt.Load(l_rdr)
+                    For i As Integer = 0 To l_rdr.FieldCount - 1
+                        l_dtt.Columns.Add(l_rdr.GetName(i), l_rdr.GetFieldType(i))
+                    Next
+                    Dim l_arr_valores(l_rdr.FieldCount - 1) As Object
+                    While l_rdr.Read()
+                        l_rdr.GetValues(l_arr_valores)
+                        l_dtt.Rows.Add(l_arr_valores)
+                    End While
                 End Using
                 Return l_dtt
             End Using

@@ -2,6 +2,8 @@
 -- columns named <table>_<column>) and the settings rows the page reads.
 -- Subtype tables share the id of their parent row: [doc_documento.ot].id = doc_documento.id,
 -- [cat_catalogo.actividad|equipo|otro].id = cat_catalogo.id.
+-- Only id and active are NOT NULL: a view column that a LEFT JOIN takes from a NOT NULL column makes
+-- DataTable.Load fail on Mono when the join finds no row.
 
 -- doc_ --------------------------------------------------------------------------------------------
 CREATE TABLE [doc_documento] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
@@ -12,21 +14,21 @@ CREATE TABLE [doc_documento.ot] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT,
 CREATE TABLE [doc_tipoDocumento] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
     tipoDocumento TEXT);
 CREATE TABLE [doc_subtipoDocumento] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
-    subtipoDocumento TEXT, id_tipoDocumento INTEGER, cantidadAuxiliar BIT NOT NULL DEFAULT 0);
+    subtipoDocumento TEXT, id_tipoDocumento INTEGER, cantidadAuxiliar BIT DEFAULT 0);
 -- document states; cierraDocumento: a document in this state can no longer be edited
 CREATE TABLE [doc_estadoTipoDocumento] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
-    estadoTipoDocumento TEXT, codigo TEXT, cierraDocumento BIT NOT NULL DEFAULT 0);
+    estadoTipoDocumento TEXT, codigo TEXT, cierraDocumento BIT DEFAULT 0);
 CREATE TABLE [doc_itemDocumento] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
     id_documento INTEGER, itemDocumento TEXT, id_itemDocumento_superior INTEGER, id_catalogo INTEGER,
-    cantidadPlaneado REAL, cantidadEjecutado REAL, cantAuxiliar REAL, esUrgente BIT NOT NULL DEFAULT 0);
+    cantidadPlaneado REAL, cantidadEjecutado REAL, cantAuxiliar REAL, esUrgente BIT DEFAULT 0);
 CREATE TABLE [doc_tarea] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
     id_documento INTEGER, tarea TEXT, porcentajeAvance INTEGER);
 CREATE TABLE [doc_evaluacion] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
     evaluacion TEXT, id_subTipodocumento INTEGER);
 CREATE TABLE [doc_pregunta] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
-    id_evaluacion INTEGER, pregunta TEXT, orden INTEGER, activa BIT NOT NULL DEFAULT 1);
+    id_evaluacion INTEGER, pregunta TEXT, orden INTEGER, activa BIT DEFAULT 1);
 CREATE TABLE [doc_opcionRespuesta] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
-    id_pregunta INTEGER, opcionRespuesta TEXT, orden INTEGER, activa BIT NOT NULL DEFAULT 1);
+    id_pregunta INTEGER, opcionRespuesta TEXT, orden INTEGER, activa BIT DEFAULT 1);
 CREATE TABLE [doc_documento_evaluacion] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
     id_documento INTEGER, id_evaluacion INTEGER, personaEncuestada TEXT, fechaEncuesta_ff DATETIME, observaciones TEXT);
 CREATE TABLE [doc_documento_opcionRespuesta] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
@@ -53,7 +55,7 @@ CREATE TABLE [cat_catalogo.actividad] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid
     [catalogo.actividad] TEXT, duracionEstimada REAL);
 -- manejaHorometro is INTEGER: the page reads it into an Integer and compares it with 1
 CREATE TABLE [cat_catalogo.equipo] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
-    [catalogo.equipo] TEXT, manejaHorometro INTEGER NOT NULL DEFAULT 0);
+    [catalogo.equipo] TEXT, manejaHorometro INTEGER DEFAULT 0);
 CREATE TABLE [cat_catalogo.otro] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
     [catalogo.otro] TEXT, costo REAL, periodoalquiler INTEGER);
 CREATE TABLE [cat_catalogo.tempario] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
@@ -66,11 +68,11 @@ CREATE TABLE [cat_seccionAtributo] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TE
     seccionAtributo TEXT, orden INTEGER);
 -- id_tipoAtributo: 1 text, 2 number, 3 date and time, 4/9/10 list, 5 checkbox list, 6 comment
 CREATE TABLE [cat_atributo] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
-    atributo TEXT, id_tipoAtributo INTEGER, id_seccionAtributo INTEGER, esVariable BIT NOT NULL DEFAULT 0,
-    esObligatorio BIT NOT NULL DEFAULT 0, valormaximo REAL, valorminimo REAL, valorDefecto TEXT, orden INTEGER);
+    atributo TEXT, id_tipoAtributo INTEGER, id_seccionAtributo INTEGER, esVariable BIT DEFAULT 0,
+    esObligatorio BIT DEFAULT 0, valormaximo REAL, valorminimo REAL, valorDefecto TEXT, orden INTEGER);
 -- the attributes of a checklist; pruebaCheckList_atributo is the checklist's default for the attribute
 CREATE TABLE [cat_pruebaCheckList_atributo] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
-    id_pruebaCheckList INTEGER, id_atributo INTEGER, pruebaCheckList_atributo TEXT, obligatorio BIT NOT NULL DEFAULT 0,
+    id_pruebaCheckList INTEGER, id_atributo INTEGER, pruebaCheckList_atributo TEXT, obligatorio BIT DEFAULT 0,
     orden INTEGER);
 
 -- equ_ --------------------------------------------------------------------------------------------
@@ -78,7 +80,7 @@ CREATE TABLE [equ_estadoEquipo] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT,
     estadoEquipo TEXT);
 -- id_equipo: the parent equipment of a component (0 for a top-level one)
 CREATE TABLE [equ_equipo] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
-    equipo TEXT, id_equipo INTEGER NOT NULL DEFAULT 0, [id_catalogo.equipo] INTEGER, id_estadoEquipo INTEGER,
+    equipo TEXT, id_equipo INTEGER DEFAULT 0, [id_catalogo.equipo] INTEGER, id_estadoEquipo INTEGER,
     id_tercero INTEGER, id_tercero_servicio INTEGER, id_sucursal INTEGER, horometroActual REAL, ultimaLectura_fh DATETIME);
 CREATE TABLE [equ_opcionAtributo] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
     id_atributo INTEGER, opcionAtributo TEXT, orden INTEGER);
@@ -92,8 +94,8 @@ CREATE TABLE [equ_falla] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active
     falla TEXT);
 -- a failure of an equipment catalog with one cause or one effect (0 when none); both are equ_falla rows
 CREATE TABLE [equ_analisisFalla] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
-    [id_catalogo.equipo] INTEGER, id_falla INTEGER, id_falla_causa INTEGER NOT NULL DEFAULT 0,
-    id_falla_efecto INTEGER NOT NULL DEFAULT 0);
+    [id_catalogo.equipo] INTEGER, id_falla INTEGER, id_falla_causa INTEGER DEFAULT 0,
+    id_falla_efecto INTEGER DEFAULT 0);
 
 -- ort_ --------------------------------------------------------------------------------------------
 CREATE TABLE [ort_canalAtencion] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
@@ -120,14 +122,14 @@ CREATE TABLE [gas_documento.ot_detalleGasto] (id INTEGER PRIMARY KEY AUTOINCREME
 
 -- seg_, ter_, gen_, gui_, rep_ -----------------------------------------------------------------------
 CREATE TABLE [seg_cargo] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
-    cargo TEXT, estecnico BIT NOT NULL DEFAULT 0);
+    cargo TEXT, estecnico BIT DEFAULT 0);
 CREATE TABLE [seg_usuario] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
-    usuario TEXT, nombre TEXT, id_grupo INTEGER, id_cargo INTEGER, id_rol INTEGER, habilitado BIT NOT NULL DEFAULT 1);
+    usuario TEXT, nombre TEXT, id_grupo INTEGER, id_cargo INTEGER, id_rol INTEGER, habilitado BIT DEFAULT 1);
 -- user preferences (module web): llave -> valor per user
 CREATE TABLE [seg_preferencia] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
     id_usuario INTEGER, llave TEXT, valor TEXT);
 CREATE TABLE [ter_tercero] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
-    tercero TEXT, esProveedor BIT NOT NULL DEFAULT 0);
+    tercero TEXT, esProveedor BIT DEFAULT 0);
 -- a contact of a tercero that is also a user of the application
 CREATE TABLE [ter_contacto] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
     contacto TEXT, id_tercero INTEGER, id_usuario INTEGER);

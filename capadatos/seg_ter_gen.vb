@@ -93,5 +93,4 @@ Namespace samm_datos
         End Function
     End Class
 
-
 End Namespace

@@ -18,7 +18,7 @@ Public NotInheritable Class SqlServerStub
         Return New SqliteParameter()
     End Function
 
-    ''' <summary>Rewrites T-SQL to SQLite: TOP n, string +, cast as varchar, getdate, isnull, SCOPE_IDENTITY.</summary>
+    ''' <summary>Rewrites T-SQL to SQLite: TOP n, string +, cast as varchar, a number joined to a keyword (4and), getdate, isnull, SCOPE_IDENTITY.</summary>
     Public Shared Function f_str_traducir(p_str_sql As String) As String
         Dim l_str As String = p_str_sql
         Dim l_mat As Match = Regex.Match(l_str, "^(\s*select\s+(distinct\s+)?)top\s+(\d+)\s+", RegexOptions.IgnoreCase)
@@ -26,6 +26,7 @@ Public NotInheritable Class SqlServerStub
         l_str = Regex.Replace(l_str, "as\s+n?varchar\s*\(\s*(max|\d+)\s*\)", "as text", RegexOptions.IgnoreCase)
         l_str = Regex.Replace(l_str, "\+(?=\s*('|cast\s*\())|(?<='\s*)\+", "||", RegexOptions.IgnoreCase)
         l_str = Regex.Replace(l_str, "\bgetdate\s*\(\s*\)", "datetime('now','localtime')", RegexOptions.IgnoreCase)
+        l_str = Regex.Replace(l_str, "(?<=[=<>(,\s]\d+)(?=[A-Za-z])", " ")
         l_str = Regex.Replace(l_str, "\bisnull\s*\(", "ifnull(", RegexOptions.IgnoreCase)
         Return Regex.Replace(l_str, "\bscope_identity\s*\(\s*\)", "last_insert_rowid()", RegexOptions.IgnoreCase)
     End Function
@@ -71,6 +72,9 @@ Public NotInheritable Class SqlServerStub
         Public Overrides Sub Close()
             m_cnn.Close()
         End Sub
+        Public Overrides Function GetSchema(collectionName As String, restrictionValues() As String) As DataTable
+            Return m_cnn.GetSchema(collectionName, restrictionValues)
+        End Function
         Protected Overrides Function BeginDbTransaction(isolationLevel As IsolationLevel) As DbTransaction
             Return New Transaccion(Me, m_cnn.BeginTransaction())
         End Function
