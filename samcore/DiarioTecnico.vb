@@ -73,14 +73,14 @@ Friend Class DiarioTecnico
             Using l_cnn As DbConnection = registro.f_cnn_conexion()
                 Dim l_lst_tecnicos As New List(Of Integer)
                 For Each l_obj_tecnico As Object In p_arr_tecnicos
-                    Dim l_dtt_usuario As DataTable = f_dtt_consultarEn(l_cnn, Nothing, "select top 1 id from [seg_usuario] where active = 1 and usuario = @usuario order by id",
+                    Dim l_dtt_usuario As DataTable = registro.f_dtt_ejecutar(l_cnn, Nothing, "select top 1 id from [seg_usuario] where active = 1 and usuario = @usuario order by id",
                                                                        "@usuario", CStr(l_obj_tecnico))
                     If l_dtt_usuario.Rows.Count = 0 Then Return "No existe el técnico """ & CStr(l_obj_tecnico) & """."
                     l_lst_tecnicos.Add(CInt(l_dtt_usuario.Rows(0)("id")))
                 Next
                 Dim l_dic_actividades As New Dictionary(Of Integer, String)
                 For Each l_obj_actividad As Object In p_arr_actividades
-                    For Each l_drw As DataRow In f_dtt_consultarEn(l_cnn, Nothing,
+                    For Each l_drw As DataRow In registro.f_dtt_ejecutar(l_cnn, Nothing,
                             "select id, [catalogo.actividad] as actividad from [view_cat_catalogo.actividad] where active = 1 " &
                             "and (cat_catalogo_actividad_codigoInventario = @codigo or cat_catalogo_actividad_catalogo_codigo = @codigo)",
                             "@codigo", CStr(l_obj_actividad)).Rows
@@ -144,11 +144,11 @@ Friend Class DiarioTecnico
     Private Function f_str_registrarActividades(p_cnn As DbConnection, p_trn As DbTransaction, p_int_id_documento As Integer, p_dic_actividades As Dictionary(Of Integer, String)) As String
         Dim l_str_resultado As String = ""
         For Each l_par_actividad As KeyValuePair(Of Integer, String) In p_dic_actividades
-            Dim l_dtt_item As DataTable = f_dtt_consultarEn(p_cnn, p_trn,
+            Dim l_dtt_item As DataTable = registro.f_dtt_ejecutar(p_cnn, p_trn,
                 "select top 1 id from [doc_itemDocumento] where active = 1 and id_documento = @documento and id_catalogo = @catalogo order by id",
                 "@documento", p_int_id_documento, "@catalogo", l_par_actividad.Key)
             If l_dtt_item.Rows.Count > 0 Then
-                f_int_ejecutarEn(p_cnn, p_trn, "update [doc_itemDocumento] set cantidadEjecutado = ifnull(cantidadEjecutado, 0) + 1 where id = @id",
+                registro.f_dtt_ejecutar(p_cnn, p_trn, "update [doc_itemDocumento] set cantidadEjecutado = ifnull(cantidadEjecutado, 0) + 1 where id = @id",
                                  "@id", l_dtt_item.Rows(0)("id"))
             Else
                 Dim l_obj_item As New doc_itemDocumento(m_int_usuario)

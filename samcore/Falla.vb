@@ -48,7 +48,7 @@ Friend Class Falla
 
     Private Sub s_insertar(p_cnn As DbConnection, p_trn As DbTransaction, p_obj_programacion As ort_programacion, p_int_id_falla As Integer,
                            p_int_id_falla_causa As Integer, p_int_id_falla_efecto As Integer)
-        f_int_ejecutarEn(p_cnn, p_trn,
+        registro.f_dtt_ejecutar(p_cnn, p_trn,
             "insert into [ort_programacion_falla] (eid, id_programacion, id_reporteTecnico, [id_documento.ot], id_falla, id_falla_causa, id_falla_efecto) " &
             "values (@eid, @programacion, @reporte, @ot, @falla, @causa, @efecto)",
             "@eid", m_str_eid, "@programacion", p_obj_programacion.a_int_id, "@reporte", p_obj_programacion.a_int_id_reporteTecnico,
