@@ -91,9 +91,9 @@ Partial Public Class interfaces_servicio_reporte
                     l_drw_fila("cat_atributo_atributo") = l_drw_fila("cat_atributo_atributo").ToString().Substring(l_drw_fila("cat_atributo_atributo").ToString().LastIndexOf(";") + 1, (l_drw_fila("cat_atributo_atributo").ToString().Length - (l_drw_fila("cat_atributo_atributo").ToString().LastIndexOf(";") + 1)))
                 End If
                 l_drw_fila("esSeccion") = False
+                l_drw_fila("ultimo_valor") = "  " + l_drw_fila("ultimovalor").ToString()
                 l_drw_fila("detalle") = "<table><tr><td class='text-primary'><label>" & web.f_str_textoDesdeArchivoRecurso("res_nombrecolumna", "maximo") & ":</label></td><td>" & l_drw_fila("valormaximo") & " </td></tr><tr> <td class='text-primary'><label>" & web.f_str_textoDesdeArchivoRecurso("res_nombrecolumna", "minimo") & ":</label></td><td>" & l_drw_fila("valorminimo") & "</td></tr>" &
                     "<tr><td class='text-primary'><label>" & web.f_str_textoDesdeArchivoRecurso("res_nombrecolumna", "ultimo") & ":</label></td><td>" & l_drw_fila("ultimo_valor") & " </td></tr><tr><td class='text-primary'><label>" & web.f_str_textoDesdeArchivoRecurso("res_nombrecolumna", "fecha") & ":</label></td><td>" & l_drw_fila("fecha_ff") & "</td></tr>" & "</table>"
-                l_drw_fila("ultimo_valor") = "  " + l_drw_fila("ultimovalor").ToString()
             End If
         Next
         Return p_dtt

@@ -284,10 +284,10 @@ Partial Public Class interfaces_servicio_reporte
         l_txt_id = seleccionarGrupoUsuario()
         ' Preference key is the enum name, "_" and the page file name up to its first dot, e.g.
         ' "/app/interfaces_servicio_reporte.aspx" gives
-        ' "reportesChb_grupo_interfaces_servicio_reporte".
+        ' "grupoUsuario_interfaces_servicio_reporte".
         Dim l_arr_url() As String = HttpContext.Current.Request.Url.AbsolutePath.Split("/")
         Dim l_arr_pagina() As String = l_arr_url(l_arr_url.Length - 1).Split(".")
-        Dim l_txt_nombrePagina As String = CType(enu_preferencias.reportesChb_grupo, enu_preferencias).ToString & "_" & l_arr_pagina(0)
+        Dim l_txt_nombrePagina As String = CType(enu_preferencias.grupoUsuario, enu_preferencias).ToString & "_" & l_arr_pagina(0)
         web.s_guardarPreferencia(l_txt_nombrePagina, l_txt_id)
         ' Drops the cached preferences so the next read picks up the value just saved.
         Page.Session("preferencias") = Nothing

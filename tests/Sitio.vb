@@ -21,7 +21,7 @@ Public Class Sitio
     Private m_sb_salida As New StringBuilder()
 
     Public Sub New()
-        CrearBase(Path.Combine(Raiz, "src", "App_Data", "samm.db"))
+        NuevaBaseSitio()
         CrearBase(BasePruebas())
         Dim l_int_puerto As Integer = f_int_puerto_libre()
         Dim l_int_fastcgi As Integer = f_int_puerto_libre()
@@ -61,6 +61,11 @@ Public Class Sitio
             l_prc.WaitForExit()
             If l_prc.ExitCode <> 0 Then Throw New Exception("./run db " & archivo & ": " & l_str_error)
         End Using
+    End Sub
+
+    ' The site's database made anew from the schema and the sample data, for a test that writes.
+    Public Shared Sub NuevaBaseSitio()
+        CrearBase(Path.Combine(Raiz, "src", "App_Data", "samm.db"))
     End Sub
 
     ' Forgets the cookies (a new session, nobody signed in).

@@ -1,0 +1,33 @@
+' Pruebas de la página del reporte de servicio, servida sobre los datos de ejemplo (tests/datos.sql).
+<Collection("sitio")>
+Public Class PaginaPruebas
+    Private Const c_str_pagina As String = "/interfaces/servicio/reportes/servicio_reporte.aspx"
+    Private ReadOnly m_sit As Sitio
+
+    Public Sub New(p_sit As Sitio)
+        m_sit = p_sit
+    End Sub
+
+    ' El bloque con ese id (tabla o lista), con el texto decodificado.
+    Private Shared Function f_str_bloque(p_str_pagina As String, p_str_etiqueta As String, p_str_id As String) As String
+        Dim l_mt As Match = Regex.Match(p_str_pagina, "<" & p_str_etiqueta & "\b[^>]*\bid=""" & p_str_id & """.*?</" & p_str_etiqueta & ">", RegexOptions.Singleline)
+        Assert.True(l_mt.Success, "no " & p_str_id & " in the page")
+        Return WebUtility.HtmlDecode(l_mt.Value)
+    End Function
+
+    <Fact>
+    Public Sub AbrirLaOrden()
+        m_sit.NuevaSesion()
+        Dim l_str As String = m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
+        Assert.Equal(200, m_sit.Estado)
+        Assert.Matches("<a [^>]*href='[^']*/forms/doc/doc_documento_ot\.aspx\?id=1'[^>]*>OT-1001</a>", l_str)
+        Assert.Contains("Mantenimiento preventivo del compresor C-100", WebUtility.HtmlDecode(l_str))
+        Assert.Contains("Carlos Pérez", f_str_bloque(l_str, "table", "grd_tecnicos"))
+        Dim l_str_actividades As String = f_str_bloque(l_str, "table", "grd_actividadesReportes")
+        For Each l_str_actividad As String In {"Inspección general", "Cambio de aceite", "Reparación de válvula"}
+            Assert.Contains(l_str_actividad, l_str_actividades)
+        Next
+        Assert.Contains(">Inspección de compresor</option>", f_str_bloque(l_str, "select", "drp_chequeo"))
+        Assert.DoesNotMatch("id=""msg_Error""[^>]*>\s*<", l_str)
+    End Sub
+End Class

@@ -1,0 +1,124 @@
+-- Sample data of company '01' (after capadatos/schema.sql and samm_logica/schema.sql): users, work order 1
+-- with its equipment, activities, checklists, variables, failures, expenses, survey, tasks and today's visit.
+-- Ids are given where other rows or the tests refer to them.
+
+-- users: tecnico1 (signed in by Web.config) and tecnico2 share group 1; contratista1 is a contact of provider 1
+INSERT INTO [seg_cargo] (id, eid, cargo, estecnico) VALUES (1, '01', 'Técnico de campo', 1), (2, '01', 'Técnico contratista', 1);
+INSERT INTO [seg_usuario] (id, eid, usuario, nombre, id_grupo, id_cargo, id_rol, habilitado) VALUES
+    (1, '01', 'tecnico1', 'Carlos Pérez', 1, 1, 1, 1),
+    (2, '01', 'tecnico2', 'Ana Gómez', 1, 1, 1, 1),
+    (3, '01', 'contratista1', 'Luis Contreras', 2, 2, 2, 1);
+INSERT INTO [ter_tercero] (id, eid, tercero, esProveedor) VALUES (1, '01', 'Servicios Técnicos del Norte', 1), (2, '01', 'Industrias Alfa', 0);
+INSERT INTO [ter_contacto] (id, eid, contacto, id_tercero, id_usuario) VALUES (1, '01', 'Luis Contreras', 1, 3);
+INSERT INTO [seg_permisoBarra] (eid, id_rol, tabla, accion) VALUES ('01', 1, 'doc_documento_ot', 'archivos');
+-- tecnico1 ticked "technicians of my group" on this page before: the technician list shows group 1
+INSERT INTO [seg_preferencia] (eid, id_usuario, llave, valor) VALUES ('01', 1, 'grupoUsuario_servicio_reporte', 'True,');
+
+-- document types (2-4: suggestions), the order's subtype and states (schema: 1 NUE)
+INSERT INTO [doc_tipoDocumento] (id, eid, tipoDocumento) VALUES
+    (1, '01', 'Orden de trabajo'), (2, '01', 'Cotización'), (3, '01', 'Requisición'), (4, '01', 'Orden de compra');
+INSERT INTO [doc_subtipoDocumento] (id, eid, subtipoDocumento, id_tipoDocumento, cantidadAuxiliar) VALUES (1, '01', 'Mantenimiento preventivo', 1, 0);
+
+-- catalogs: types (drp_tipoCatalogo matches the list position with the id), subtypes, items
+INSERT INTO [cat_tipoCatalogo] (id, eid, tipoCatalogo) VALUES
+    (1, '01', 'Repuestos'), (2, '01', 'Herramientas'), (3, '01', 'Actividades'), (4, '01', 'Equipos'), (5, '01', 'Servicios'), (6, '01', 'Gastos');
+INSERT INTO [cat_subtipoCatalogo] (id, eid, subtipoCatalogo, id_tipoCatalogo) VALUES
+    (1, '01', 'Preventivo', 3), (2, '01', 'Correctivo', 3), (3, '01', 'Compresores', 4),
+    (4, '01', 'Viáticos', 6), (5, '01', 'Materiales', 6), (6, '01', 'Filtros', 1);
+INSERT INTO [cat_catalogo] (id, eid, catalogo, codigoInventario, codigo, id_subtipoCatalogo) VALUES
+    (1, '01', 'Inspección general', 'ACT-001', NULL, 1),
+    (2, '01', 'Cambio de aceite', 'ACT-002', NULL, 1),
+    (3, '01', 'Reparación de válvula', 'ACT-003', NULL, 2),
+    (4, '01', 'Visita fija', 'ACT-VF', 'SAMMVF', 1),
+    (10, '01', 'Compresor de tornillo', 'EQ-CT', NULL, 3),
+    (11, '01', 'Motor eléctrico', 'EQ-ME', NULL, 3),
+    (20, '01', 'Alimentación', 'GAS-001', NULL, 4),
+    (21, '01', 'Hospedaje', 'GAS-002', NULL, 4),
+    (22, '01', 'Cinta aislante', 'GAS-003', NULL, 5),
+    (30, '01', 'Filtro de aire', 'REP-001', NULL, 6),
+    (31, '01', 'Filtro de aceite', 'REP-002', NULL, 6);
+INSERT INTO [cat_catalogo.actividad] (id, eid, [catalogo.actividad], duracionEstimada) VALUES
+    (1, '01', 'Inspección general', 1), (2, '01', 'Cambio de aceite', 0.5), (3, '01', 'Reparación de válvula', 2), (4, '01', 'Visita fija', 1);
+INSERT INTO [cat_catalogo.equipo] (id, eid, [catalogo.equipo], manejaHorometro) VALUES (10, '01', 'Compresor de tornillo', 1), (11, '01', 'Motor eléctrico', 0);
+INSERT INTO [cat_catalogo.otro] (id, eid, [catalogo.otro], costo, periodoalquiler) VALUES
+    (20, '01', 'Alimentación', 25000, 0), (21, '01', 'Hospedaje', 80000, NULL), (22, '01', 'Cinta aislante', 4500, 0);
+INSERT INTO [cat_catalogo.tempario] (id, eid, [catalogo.tempario]) VALUES (1, '01', 'Preventivo compresor: 2 h');
+
+-- equipment 1 (catalog 10, hour meter) with components 2 and 3; states
+INSERT INTO [equ_estadoEquipo] (id, eid, estadoEquipo, active) VALUES
+    (1, '01', 'Operativo', 1), (2, '01', 'En mantenimiento', 1), (3, '01', 'Fuera de servicio', 1), (4, '01', 'Dado de baja', 0);
+INSERT INTO [equ_equipo] (id, eid, equipo, id_equipo, [id_catalogo.equipo], id_estadoEquipo, id_tercero, id_tercero_servicio, id_sucursal, horometroActual, ultimaLectura_fh) VALUES
+    (1, '01', 'Compresor C-100', 0, 10, 1, 2, 1, 1, 1250, datetime('now', 'localtime', '-7 days')),
+    (2, '01', 'Motor M-1', 1, 11, 1, 2, 1, 1, NULL, NULL),
+    (3, '01', 'Tablero eléctrico', 1, 11, 1, 2, 1, 1, NULL, NULL);
+
+-- work order 1: OT-1001, new, assigned to tecnico1, provider 1
+INSERT INTO [doc_documento] (id, eid, prefijo, documento_numero, documento, id_subtipoDocumento, id_usuario_asignado, id_estadoTipoDocumento) VALUES
+    (1, '01', 'OT', 1001, 'Mantenimiento preventivo del compresor C-100 y revisión de la fuga de aire en la descarga', 1, 1, 1);
+INSERT INTO [doc_documento.ot] (id, eid, id_equipo, id_tercero_proveedor, diagnosticoInicial) VALUES
+    (1, '01', 1, 1, 'Ruido anormal y pérdida de presión');
+INSERT INTO [doc_itemDocumento] (eid, id_documento, itemDocumento, id_itemDocumento_superior, id_catalogo, cantidadPlaneado, cantidadEjecutado) VALUES
+    ('01', 1, 'Inspección general', 0, 1, 1, 0), ('01', 1, 'Cambio de aceite', 0, 2, 0.5, 0), ('01', 1, 'Reparación de válvula', 0, 3, 2, 0);
+INSERT INTO [doc_tarea] (eid, id_documento, tarea, porcentajeAvance) VALUES ('01', 1, 'Limpiar filtros', 0), ('01', 1, 'Ajustar correas', 50);
+INSERT INTO [doc_documento_catalogo.tempario] (eid, id_documento, [id_catalogo.tempario]) VALUES ('01', 1, 1);
+
+-- checklists 1 and 2 of catalog 10; checklist 1 holds one attribute of each type 1-6, 9, 10
+INSERT INTO [cat_seccionAtributo] (id, eid, seccionAtributo, orden) VALUES (1, '01', 'Datos generales', 1), (2, '01', 'Mediciones', 2);
+INSERT INTO [cat_atributo] (id, eid, atributo, id_tipoAtributo, id_seccionAtributo, esVariable, esObligatorio, valormaximo, valorminimo, valorDefecto, orden) VALUES
+    (1, '01', 'Observación visual', 1, 1, 0, 0, NULL, NULL, '', 1),
+    (2, '01', 'Presión de descarga (psi)', 2, 2, 0, 1, NULL, NULL, '', 1),
+    (3, '01', 'Fecha de la última revisión', 3, 1, 0, 0, NULL, NULL, '', 2),
+    (4, '01', 'Estado de las correas', 4, 1, 0, 0, NULL, NULL, '', 3),
+    (5, '01', 'Elementos revisados', 5, 1, 0, 0, NULL, NULL, '4,5', 4),
+    (6, '01', 'Comentarios', 6, 1, 0, 0, NULL, NULL, '', 5),
+    (7, '01', 'Nivel de aceite', 9, 2, 0, 0, NULL, NULL, '', 2),
+    (8, '01', 'Ruido', 10, 2, 0, 0, NULL, NULL, '', 3),
+    (9, '01', 'Temperatura (°C)', 2, 2, 1, 1, 90, 20, '', 4),
+    (10, '01', 'Presión de trabajo (psi)', 2, 2, 1, 0, 150, 80, '', 5),
+    (11, '01', 'Corriente (A)', 2, 2, 1, 0, 40, 5, '', 6);
+INSERT INTO [equ_opcionAtributo] (id, eid, id_atributo, opcionAtributo, orden) VALUES
+    (1, '01', 4, 'Bueno', 1), (2, '01', 4, 'Regular', 2), (3, '01', 4, 'Malo', 3),
+    (4, '01', 5, 'Filtro', 1), (5, '01', 5, 'Correas', 2), (6, '01', 5, 'Mangueras', 3),
+    (7, '01', 7, 'Alto', 1), (8, '01', 7, 'Normal', 2), (9, '01', 7, 'Bajo', 3),
+    (10, '01', 8, 'Normal', 1), (11, '01', 8, 'Anormal', 2);
+INSERT INTO [cat_pruebaCheckList] (id, eid, pruebaCheckList) VALUES (1, '01', 'Inspección de compresor'), (2, '01', 'Prueba de arranque');
+INSERT INTO [cat_catalogo.equipo_pruebaCheckList] (eid, [id_catalogo.equipo], id_pruebaCheckList) VALUES ('01', 10, 1), ('01', 10, 2);
+INSERT INTO [cat_pruebaCheckList_atributo] (eid, id_pruebaCheckList, id_atributo, pruebaCheckList_atributo, obligatorio, orden) VALUES
+    ('01', 1, 1, '', 0, 1), ('01', 1, 2, '', 1, 2), ('01', 1, 3, '', 0, 3), ('01', 1, 4, '1', 0, 4),
+    ('01', 1, 5, '', 0, 5), ('01', 1, 6, '', 0, 6), ('01', 1, 7, '8', 0, 7), ('01', 1, 8, '10', 0, 8),
+    ('01', 2, 2, '', 1, 1), ('01', 2, 6, '', 0, 2);
+
+-- variables: last readings of 9 and 10 on equipment 1 and of 11 on component 2
+INSERT INTO [equ_equipoAtributo] (eid, id_equipo, id_atributo, equipoAtributo, fecha_ff) VALUES
+    ('01', 1, 9, '65', datetime('now', 'localtime', '-7 days')),
+    ('01', 1, 10, '110', datetime('now', 'localtime', '-7 days')),
+    ('01', 2, 11, '18', datetime('now', 'localtime', '-7 days'));
+
+-- failures of catalog 10 with causes and effects
+INSERT INTO [equ_falla] (id, eid, falla) VALUES
+    (1, '01', 'Sobrecalentamiento'), (2, '01', 'Fuga de aire'), (3, '01', 'Filtro obstruido'),
+    (4, '01', 'Falta de lubricación'), (5, '01', 'Parada del equipo'), (6, '01', 'Baja presión');
+INSERT INTO [equ_analisisFalla] (eid, [id_catalogo.equipo], id_falla, id_falla_causa, id_falla_efecto) VALUES
+    ('01', 10, 1, 3, 0), ('01', 10, 1, 4, 0), ('01', 10, 1, 0, 5), ('01', 10, 2, 0, 6);
+
+-- survey of the order's subtype
+INSERT INTO [doc_evaluacion] (id, eid, evaluacion, id_subTipodocumento) VALUES (1, '01', 'Satisfacción del cliente', 1);
+INSERT INTO [doc_pregunta] (id, eid, id_evaluacion, pregunta, orden) VALUES
+    (1, '01', 1, '¿El técnico llegó a tiempo?', 1), (2, '01', 1, '¿Cómo califica el servicio?', 2);
+INSERT INTO [doc_opcionRespuesta] (eid, id_pregunta, opcionRespuesta, orden) VALUES
+    ('01', 1, 'Sí', 1), ('01', 1, 'No', 2), ('01', 2, 'Bueno', 1), ('01', 2, 'Regular', 2), ('01', 2, 'Malo', 3);
+
+-- service channels and suggested texts (functionality 314)
+INSERT INTO [ort_canalAtencion] (id, eid, canalAtencion) VALUES (1, '01', 'Presencial'), (2, '01', 'Telefónico'), (3, '01', 'Remoto');
+INSERT INTO [gui_campoTexto] (id, eid, campoTexto_codigo, id_funcionalidad) VALUES
+    (1, '01', 'txt_trabajos', 314), (2, '01', 'txt_compromisos', 314), (3, '01', 'txt_recomendaciones', 314);
+INSERT INTO [gui_textoDefecto] (eid, id_campoTexto, textoDefecto, texto) VALUES
+    ('01', 1, 'Mantenimiento preventivo', 'Se realizó el mantenimiento preventivo según el plan.'),
+    ('01', 1, 'Inspección', 'Se inspeccionó el equipo sin novedades.'),
+    ('01', 2, 'Volver en 30 días', 'Se acuerda una nueva visita en 30 días.'),
+    ('01', 3, 'Cambiar filtros', 'Se recomienda cambiar los filtros en la próxima visita.');
+
+-- today's visit (type 3) of order 1 for tecnico1, 00:30 to 02:30
+INSERT INTO [ort_programacion] (id, eid, programacion, comentario, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion) VALUES
+    (1, '01', 'Visita preventiva', 'Revisar el compresor C-100', 3, 1, 1,
+     datetime(date('now', 'localtime'), '+30 minutes'), datetime(date('now', 'localtime'), '+150 minutes'), 2);
