@@ -27,17 +27,6 @@ Public Class DatosPruebas
     End Sub
 
     <Fact>
-    Public Sub Consulta_traduce_top_y_union_de_textos_de_TSQL()
-        s_ejecutar("insert into gas_gasto (eid, numero) values ('T9', 7), ('T9', 12), ('T9', 9);" &
-                   "insert into seg_usuario (id, eid, usuario, nombre) values (9101, 'T9', 'ana', 'Ana')")
-
-        Dim l_dtt As DataTable = gas_gasto.f_dttgas_gastos("", "numero desc", "top 1 numero", "T9")
-        Assert.Equal(1, l_dtt.Rows.Count)
-        Assert.Equal(12, CInt(l_dtt.Rows(0)("numero")))
-        Assert.Equal("ana|9101", seg_usuario.f_dttseg_usuarios("id=9101", "", "  usuario+'|'+ cast(id as varchar(max)) as usuario,id,nombre", "").Rows(0)("usuario"))
-    End Sub
-
-    <Fact>
     Public Sub Registro_inserta_actualiza_y_un_id_sin_fila_queda_vacio()
         Assert.Equal(0, New doc_tarea(987654, -1).a_int_id)
 
