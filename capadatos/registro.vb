@@ -1,6 +1,3 @@
-Imports System.Configuration
-Imports System.Reflection
-
 Namespace samm_datos
 
     ''' <summary>

@@ -1,9 +1,6 @@
 ' Stand-in for the product's sign-in: signs in the login named in Web.config (appSettings
 ' "usuarioInicioSesion"), or the one in the query string parameter "usuarioPrueba", and puts
 ' id_usuario, eid, id_rol and id_tercero_proveedor in the session as the product's sign-in would.
-Imports System.Configuration
-Imports System.Data.Common
-Imports System.Web
 
 Public Class InicioSesion
     Implements IHttpModule

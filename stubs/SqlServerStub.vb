@@ -1,9 +1,5 @@
 ' Stand-in for SQL Server: an ADO.NET provider that runs the application's T-SQL on SQLite
 ' (Mono.Data.Sqlite), rewriting only what SQLite lacks. Registered in Web.config as "SqlServerStub".
-Imports System.Data
-Imports System.Data.Common
-Imports System.Text.RegularExpressions
-Imports Mono.Data.Sqlite
 
 Public NotInheritable Class SqlServerStub
     Inherits DbProviderFactory

@@ -1,5 +1,4 @@
 ' Pruebas de la capa de datos (capadatos.samm_datos) y del sustituto de SQL Server sobre una base nueva.
-Imports capadatos.samm_datos
 
 Public Class DatosPruebas
     Implements IClassFixture(Of BaseLogicaPruebas)
