@@ -355,6 +355,7 @@ Partial Public Class interfaces_servicio_reporte
                         ' stays read-only even if other code ignores a_bol_puedeeditar.
                         a_bol_puedeeditar = False
                         msg_Error.InnerText = web.f_str_textoDesdeArchivoRecurso("res_mensajes", "tecnicoproreporte")
+                        msg_Error.Visible = True
                         lnk_guardar.Enabled = False
                         lnk_firmar.Enabled = False
                     End If
@@ -363,6 +364,7 @@ Partial Public Class interfaces_servicio_reporte
         Else
             a_bol_puedeeditar = False
             msg_Error.InnerText = web.f_str_textoDesdeArchivoRecurso("res_mensajes", "estadonoreportar")
+            msg_Error.Visible = True
             lnk_guardar.Enabled = False
             lnk_firmar.Enabled = False
         End If

@@ -122,3 +122,28 @@ INSERT INTO [gui_textoDefecto] (eid, id_campoTexto, textoDefecto, texto) VALUES
 INSERT INTO [ort_programacion] (id, eid, programacion, comentario, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion) VALUES
     (1, '01', 'Visita preventiva', 'Revisar el compresor C-100', 3, 1, 1,
      datetime(date('now', 'localtime'), '+30 minutes'), datetime(date('now', 'localtime'), '+150 minutes'), 2);
+
+-- issue 12
+-- OT-1200: order 1 closed; OT-1201: provider 1200 on equipment 1200 (serviced by 1200); OT-1202: provider
+-- 1200 on equipment 1 (serviced by provider 1); an inactive channel. Company '12' lists only the sections
+-- information, checklist and service channel, with its own channels; tecnico12 signs in there.
+INSERT INTO [ter_tercero] (id, eid, tercero, esProveedor) VALUES (1200, '01', 'Mantenimientos del Sur', 1);
+INSERT INTO [equ_equipo] (id, eid, equipo, id_equipo, [id_catalogo.equipo], id_estadoEquipo, id_tercero, id_tercero_servicio, id_sucursal) VALUES
+    (1200, '01', 'Motor M-1200', 0, 11, 1, 2, 1200, 1);
+INSERT INTO [doc_documento] (id, eid, prefijo, documento_numero, documento, id_subtipoDocumento, id_usuario_asignado, id_estadoTipoDocumento) VALUES
+    (1200, '01', 'OT', 1200, 'Orden cerrada del compresor C-100', 1, 1, (SELECT id FROM [doc_estadoTipoDocumento] WHERE eid = '01' AND codigo = 'CER')),
+    (1201, '01', 'OT', 1201, 'Revisión del motor M-1200', 1, 1, (SELECT id FROM [doc_estadoTipoDocumento] WHERE eid = '01' AND codigo = 'NUE')),
+    (1202, '01', 'OT', 1202, 'Revisión del compresor C-100 por otro proveedor', 1, 1, (SELECT id FROM [doc_estadoTipoDocumento] WHERE eid = '01' AND codigo = 'NUE')),
+    (1203, '12', 'OT', 1203, 'Orden de la empresa 12', 1, 1200, 1);
+INSERT INTO [doc_documento.ot] (id, eid, id_equipo, id_tercero_proveedor, diagnosticoInicial) VALUES
+    (1200, '01', 1, 1, ''), (1201, '01', 1200, 1200, ''), (1202, '01', 1, 1200, ''), (1203, '12', 1, 0, '');
+INSERT INTO [doc_itemDocumento] (eid, id_documento, itemDocumento, id_itemDocumento_superior, id_catalogo, cantidadPlaneado, cantidadEjecutado) VALUES
+    ('01', 1200, 'Inspección general', 0, 1, 1, 0);
+INSERT INTO [ort_canalAtencion] (id, eid, canalAtencion, active) VALUES
+    (1200, '01', 'Fax', 0), (1201, '12', 'Visita técnica', 1), (1202, '12', 'Correo', 0);
+INSERT INTO [seg_usuario] (id, eid, usuario, nombre, id_grupo, id_cargo, id_rol, habilitado) VALUES
+    (1200, '12', 'tecnico12', 'Marta Ruiz', 1200, 1, 1200, 1);
+INSERT INTO [gen_config] (eid, modulo, config, valor, descripcion) VALUES
+    ('12', 'ots', 'documentoparaot', '1,2,14', 'Secciones del reporte de servicio'),
+    ('12', 'ots', 'registrosEnCheckList', '50', 'Máximo de registros mostrados en una lista');
+INSERT INTO [cat_pruebaCheckList] (id, eid, pruebaCheckList) VALUES (1200, '12', 'Lista de la empresa 12');

@@ -1,0 +1,98 @@
+' Quién puede reportar (estado de la orden, contratistas), el botón de archivos, las secciones y el canal
+' de servicio, sobre los datos de ejemplo (tests/datos.sql, bloque "issue 12").
+<Collection("sitio")>
+Public Class PermisosPruebas
+    Private Const c_str_pagina As String = "/interfaces/servicio/reportes/servicio_reporte.aspx"
+    Private ReadOnly m_sit As Sitio
+
+    Public Sub New(p_sit As Sitio)
+        m_sit = p_sit
+    End Sub
+
+    Private Shared Function f_str_bloque(p_str_pagina As String, p_str_etiqueta As String, p_str_id As String) As String
+        Dim l_mt As Match = Regex.Match(p_str_pagina, "<" & p_str_etiqueta & "\b[^>]*\bid=""" & p_str_id & """.*?</" & p_str_etiqueta & ">", RegexOptions.Singleline)
+        Assert.True(l_mt.Success, "no " & p_str_id & " in the page")
+        Return WebUtility.HtmlDecode(l_mt.Value)
+    End Function
+
+    ' The message shown in msg_Error, "" when it is not rendered.
+    Private Shared Function f_str_error(p_str_pagina As String) As String
+        Dim l_mt As Match = Regex.Match(p_str_pagina, "<ul\b[^>]*\bid=""msg_Error""[^>]*>(.*?)</ul>", RegexOptions.Singleline)
+        Return If(l_mt.Success, WebUtility.HtmlDecode(l_mt.Groups(1).Value).Trim(), "")
+    End Function
+
+    ' Save and sign: disabled link buttons render without href.
+    Private Shared Sub s_botones(p_str_pagina As String, p_bol_habilitados As Boolean)
+        For Each l_str_id As String In {"lnk_guardar", "lnk_firmar"}
+            Dim l_mt As Match = Regex.Match(p_str_pagina, "<a\b[^>]*\bid=""" & l_str_id & """[^>]*>")
+            Assert.True(l_mt.Success, "no " & l_str_id)
+            Assert.Equal(p_bol_habilitados, l_mt.Value.Contains("__doPostBack"))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub OrdenCerradaSoloLectura()
+        m_sit.NuevaSesion()
+        Dim l_str As String = m_sit.Abrir(c_str_pagina & "?idot=1200", "tecnico1")
+        Assert.Equal("El estado de la orden de trabajo no permite reportar.", f_str_error(l_str))
+        s_botones(l_str, False)
+        Assert.DoesNotContain("<option", f_str_bloque(l_str, "select", "drp_chequeo"))
+        Assert.DoesNotContain("Carlos Pérez", WebUtility.HtmlDecode(l_str))
+    End Sub
+
+    <Fact>
+    Public Sub ContratistaReportaSoloSusOrdenes()
+        m_sit.NuevaSesion()
+        ' order 1 names provider 1; order 1202 names another but its equipment is serviced by provider 1
+        For Each l_str_ot As String In {"1", "1202"}
+            Dim l_str As String = m_sit.Abrir(c_str_pagina & "?idot=" & l_str_ot, "contratista1")
+            Assert.Equal("", f_str_error(l_str))
+            s_botones(l_str, True)
+            Assert.Contains(">Inspección de compresor</option>", f_str_bloque(l_str, "select", "drp_chequeo"))
+        Next
+        ' order 1201: another provider on equipment serviced by it
+        Dim l_str_ajena As String = m_sit.Abrir(c_str_pagina & "?idot=1201", "contratista1")
+        Assert.Equal("El proveedor no está asignado a esta orden de trabajo ni al servicio del equipo: no puede reportar.", f_str_error(l_str_ajena))
+        s_botones(l_str_ajena, False)
+        ' staff may report it
+        m_sit.NuevaSesion()
+        Dim l_str_personal As String = m_sit.Abrir(c_str_pagina & "?idot=1201", "tecnico1")
+        Assert.Equal("", f_str_error(l_str_personal))
+        s_botones(l_str_personal, True)
+    End Sub
+
+    <Fact>
+    Public Sub BotonArchivosSegunPermisoDelRol()
+        m_sit.NuevaSesion()
+        Dim l_str As String = m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
+        Dim l_str_boton As String = f_str_bloque(l_str, "a", "lnk_Archivo")
+        Assert.Contains("popup_ventanaNuevo('-','' ,'' ,'' ,'&t=arc&tab=doc_documento_ot&id=1');return false;", l_str_boton)
+        Assert.Contains("Archivos", l_str_boton)
+        m_sit.NuevaSesion()
+        l_str = m_sit.Abrir(c_str_pagina & "?idot=1", "contratista1")
+        Assert.DoesNotContain("id=""div_Archivo""", l_str)
+        Assert.DoesNotContain("lnk_Archivo", l_str)
+    End Sub
+
+    <Fact>
+    Public Sub SeccionesYCanalesDeLaEmpresa()
+        ' company '12' lists sections 1, 2 and 14 and has one active and one inactive channel
+        m_sit.NuevaSesion()
+        Dim l_str As String = m_sit.Abrir(c_str_pagina & "?idot=1203", "tecnico12")
+        For Each l_str_div As String In {"div_info", "div_chequeo", "div_canalServicio"}
+            Assert.Contains("id=""" & l_str_div & """", l_str)
+        Next
+        For Each l_str_div As String In {"div_tecnicos", "div_tiempos", "div_variables", "div_Estado", "div_fallas", "div_gastos", "div_sugeridos", "div_evaluacion", "div_sec_horometro"}
+            Assert.DoesNotContain("id=""" & l_str_div & """", l_str)
+        Next
+        Dim l_str_canales As String = f_str_bloque(l_str, "select", "drp_canalServicio")
+        Assert.Equal(2, Regex.Matches(l_str_canales, "<option").Count)
+        Assert.Contains("<option value=""1201"">Visita técnica</option>", l_str_canales)
+        ' company '01': its active channels, not the inactive one
+        m_sit.NuevaSesion()
+        l_str_canales = f_str_bloque(m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1"), "select", "drp_canalServicio")
+        Assert.Equal(4, Regex.Matches(l_str_canales, "<option").Count)
+        Assert.Contains(">Remoto</option>", l_str_canales)
+        Assert.DoesNotContain("Fax", l_str_canales)
+    End Sub
+End Class
