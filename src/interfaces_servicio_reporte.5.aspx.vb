@@ -269,7 +269,7 @@ Partial Class interfaces_servicio_reporte
         Dim l_arr_partPath As String() = l_str_url.Split("/"c)
         Dim l_str_archivoAspx As String = l_arr_partPath(l_arr_partPath.Length - 1)
         Dim l_arr_spArchivoAspx As String() = l_str_archivoAspx.Split("."c)
-        Dim l_str_keyPref As String = enu_preferencias.doc_documento_evaluacion.ToString() + "_" + l_arr_spArchivoAspx(0)
+        Dim l_str_keyPref As String = enu_preferencias.grupoUsuario.ToString() + "_" + l_arr_spArchivoAspx(0)
 
         Dim l_str_valorPref As String = f_str_leerPreferencia(l_str_keyPref)
         Dim l_arr_grupo As String() = l_str_valorPref.Split(","c)

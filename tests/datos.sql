@@ -122,3 +122,19 @@ INSERT INTO [gui_textoDefecto] (eid, id_campoTexto, textoDefecto, texto) VALUES
 INSERT INTO [ort_programacion] (id, eid, programacion, comentario, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion) VALUES
     (1, '01', 'Visita preventiva', 'Revisar el compresor C-100', 3, 1, 1,
      datetime(date('now', 'localtime'), '+30 minutes'), datetime(date('now', 'localtime'), '+150 minutes'), 2);
+
+-- issue 5
+-- contratista2: group 2 like contratista1 but no contact of provider 1 (a contractor sees only its own)
+INSERT INTO [seg_usuario] (id, eid, usuario, nombre, id_grupo, id_cargo, id_rol, habilitado) VALUES
+    (500, '01', 'contratista2', 'Marta Ríos', 2, 2, 2, 1);
+-- order 1: a type 3 visit of tecnico2 on 15/01/2030 planning activity 2, with activity 3 in its child row
+INSERT INTO [ort_programacion] (id, eid, programacion, comentario, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion, id_programacion, [id_catalogo.actividad]) VALUES
+    (500, '01', 'Visita correctiva', 'Cambiar el aceite y la válvula', 3, 1, 2, '2030-01-15 08:00:00', '2030-01-15 10:00:00', 2, NULL, 2),
+    (501, '01', 'Visita correctiva', '', NULL, 1, NULL, NULL, NULL, 2, 500, 3);
+-- order 500: nobody assigned and nobody scheduled (the report lists the signed-in user)
+INSERT INTO [doc_documento] (id, eid, prefijo, documento_numero, documento, id_subtipoDocumento, id_usuario_asignado, id_estadoTipoDocumento) VALUES
+    (500, '01', 'OT', 1500, 'Revisión del motor M-1', 1, 0, 1);
+INSERT INTO [doc_documento.ot] (id, eid, id_equipo, id_tercero_proveedor, diagnosticoInicial) VALUES (500, '01', 2, 0, '');
+-- UPDATE of schema.sql's documentoparaot: times (5) before technicians (4), so a report opened with
+-- ?prog=N ticks the schedule's activities in the activity grid already loaded
+UPDATE [gen_config] SET valor = '1,2,3,5,4,6,7,8,9,10,11,12,13,14,15,16,17,18' WHERE eid = '01' AND config = 'documentoparaot';
