@@ -183,9 +183,9 @@ Partial Public Class interfaces_servicio_reporte
         If drp_evaluacion.SelectedValue <> "0" Then
             Dim l_int_valor As Integer = CInt(drp_evaluacion.SelectedValue)
             l_str_where = "id_documento=" & l_doc_documentoOt.a_int_id & " and id_evaluacion=" & l_int_valor
+            tbox_observaciones.Text = ""
             s_marcarGrilla(l_str_where)
             lbl_observaciones.Visible = True
-            tbox_observaciones.Text = ""
             tbox_observaciones.Visible = True
         Else
             lbl_observaciones.Visible = False

@@ -122,3 +122,21 @@ INSERT INTO [gui_textoDefecto] (eid, id_campoTexto, textoDefecto, texto) VALUES
 INSERT INTO [ort_programacion] (id, eid, programacion, comentario, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion) VALUES
     (1, '01', 'Visita preventiva', 'Revisar el compresor C-100', 3, 1, 1,
      datetime(date('now', 'localtime'), '+30 minutes'), datetime(date('now', 'localtime'), '+150 minutes'), 2);
+
+-- issue 10
+-- survey 1000 of the order's subtype, answered on order 1: its questions go by orden (1002 first), 1001 and
+-- option 1002 are inactive
+INSERT INTO [doc_evaluacion] (id, eid, evaluacion, id_subTipodocumento) VALUES (1000, '01', 'Seguridad en sitio', 1);
+INSERT INTO [doc_pregunta] (id, eid, id_evaluacion, pregunta, orden, activa) VALUES
+    (1000, '01', 1000, '¿Usó el equipo de protección?', 2, 1), (1001, '01', 1000, '¿Firmó el permiso anterior?', 1, 0),
+    (1002, '01', 1000, '¿Señalizó el área?', 1, 1);
+INSERT INTO [doc_opcionRespuesta] (id, eid, id_pregunta, opcionRespuesta, orden, activa) VALUES
+    (1000, '01', 1000, 'Sí', 1, 1), (1001, '01', 1000, 'No', 2, 1), (1002, '01', 1000, 'En parte', 3, 0),
+    (1003, '01', 1002, 'Sí', 1, 1), (1004, '01', 1002, 'No', 2, 1);
+INSERT INTO [doc_documento_evaluacion] (id, eid, id_documento, id_evaluacion, personaEncuestada, fechaEncuesta_ff, observaciones) VALUES
+    (1000, '01', 1, 1000, 'Jorge Ruiz', datetime('now', 'localtime', '-7 days'), 'Faltan guantes');
+INSERT INTO [doc_documento_opcionRespuesta] (id, eid, id_documento, id_pregunta, id_opcionRespuesta) VALUES (1000, '01', 1, 1000, 1001);
+-- catalog type 2: more catalogs (51) than registrosEnCheckList (50), so they are searched, not ticked
+INSERT INTO [cat_subtipoCatalogo] (id, eid, subtipoCatalogo, id_tipoCatalogo) VALUES (1000, '01', 'Herramientas de mano', 2);
+WITH RECURSIVE n(i) AS (SELECT 1000 UNION ALL SELECT i + 1 FROM n WHERE i < 1050)
+INSERT INTO [cat_catalogo] (id, eid, catalogo, codigoInventario, id_subtipoCatalogo) SELECT i, '01', 'Llave ' || (i - 999), 'HER-' || i, 1000 FROM n;
