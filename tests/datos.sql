@@ -122,3 +122,12 @@ INSERT INTO [gui_textoDefecto] (eid, id_campoTexto, textoDefecto, texto) VALUES
 INSERT INTO [ort_programacion] (id, eid, programacion, comentario, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion) VALUES
     (1, '01', 'Visita preventiva', 'Revisar el compresor C-100', 3, 1, 1,
      datetime(date('now', 'localtime'), '+30 minutes'), datetime(date('now', 'localtime'), '+150 minutes'), 2);
+
+-- issue 9
+-- a failure of another catalog (not listed for order 1), a rental expense item (never listed) and the last expense, number 41
+INSERT INTO [equ_falla] (id, eid, falla) VALUES (900, '01', 'Vibración excesiva');
+INSERT INTO [equ_analisisFalla] (id, eid, [id_catalogo.equipo], id_falla, id_falla_causa, id_falla_efecto) VALUES (900, '01', 11, 900, 0, 0);
+INSERT INTO [cat_catalogo] (id, eid, catalogo, codigoInventario, codigo, id_subtipoCatalogo) VALUES (900, '01', 'Alquiler de andamio', 'GAS-900', NULL, 5);
+INSERT INTO [cat_catalogo.otro] (id, eid, [catalogo.otro], costo, periodoalquiler) VALUES (900, '01', 'Alquiler de andamio', 150000, 1);
+INSERT INTO [gas_gasto] (id, eid, gasto, concepto, numero, fecha_ff, id_tipogasto, id_estadoTipoDocumento, id_usuario_solicitante) VALUES
+    (900, '01', 'OT-1000', 'Viáticos de la visita anterior', 41, datetime('now', 'localtime', '-30 days'), 2, 1, 1);

@@ -321,7 +321,7 @@
             <span id="lbl_sinFallas" runat="server" class="mensaje-info"></span>
             <label id="lbl_falla" runat="server"></label>
             <asp:HiddenField ID="hd_idCatEquipo" runat="server" />
-            <asp:GridView ID="grd_falla" runat="server" AutoGenerateColumns="false" ShowHeader="false" GridLines="None">
+            <asp:GridView ID="grd_falla" runat="server" ClientIDMode="AutoID" AutoGenerateColumns="false" ShowHeader="false" GridLines="None">
                 <Columns>
                     <asp:TemplateField>
                         <ItemTemplate>
