@@ -37,7 +37,7 @@ Public Class PermisosPruebas
         Assert.Equal("El estado de la orden de trabajo no permite reportar.", f_str_error(l_str))
         s_botones(l_str, False)
         Assert.DoesNotContain("<option", f_str_bloque(l_str, "select", "drp_chequeo"))
-        Assert.DoesNotContain("Carlos Pérez", WebUtility.HtmlDecode(l_str))
+        Assert.DoesNotMatch("id=""grd_tecnicos""((?!</table>).)*Carlos Pérez", WebUtility.HtmlDecode(l_str).Replace(vbLf, " "))
     End Sub
 
     <Fact>

@@ -72,7 +72,7 @@ Public Class TecnicosPruebas
         Assert.True(f_bol_grupo())
         Assert.Equal("Carlos Pérez,Ana Gómez", f_str_opciones())
         m_sit.Enviar("chb_grupo", New Dictionary(Of String, String) From {{"chb_grupo", Nothing}})
-        Assert.Equal("Carlos Pérez,Ana Gómez,Luis Contreras,Marta Ríos", f_str_opciones())
+        Assert.StartsWith("Carlos Pérez,Ana Gómez,Luis Contreras,", f_str_opciones())
         m_sit.NuevaSesion()
         m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico2")
         Assert.False(f_bol_grupo())

@@ -179,3 +179,11 @@ INSERT INTO [doc_documento_opcionRespuesta] (id, eid, id_documento, id_pregunta,
 INSERT INTO [cat_subtipoCatalogo] (id, eid, subtipoCatalogo, id_tipoCatalogo) VALUES (1000, '01', 'Herramientas de mano', 2);
 WITH RECURSIVE n(i) AS (SELECT 1000 UNION ALL SELECT i + 1 FROM n WHERE i < 1050)
 INSERT INTO [cat_catalogo] (id, eid, catalogo, codigoInventario, id_subtipoCatalogo) SELECT i, '01', 'Llave ' || (i - 999), 'HER-' || i, 1000 FROM n;
+-- issue 9
+-- a failure of another catalog (not listed for order 1), a rental expense item (never listed) and the last expense, number 41
+INSERT INTO [equ_falla] (id, eid, falla) VALUES (900, '01', 'Vibración excesiva');
+INSERT INTO [equ_analisisFalla] (id, eid, [id_catalogo.equipo], id_falla, id_falla_causa, id_falla_efecto) VALUES (900, '01', 11, 900, 0, 0);
+INSERT INTO [cat_catalogo] (id, eid, catalogo, codigoInventario, codigo, id_subtipoCatalogo) VALUES (900, '01', 'Alquiler de andamio', 'GAS-900', NULL, 5);
+INSERT INTO [cat_catalogo.otro] (id, eid, [catalogo.otro], costo, periodoalquiler) VALUES (900, '01', 'Alquiler de andamio', 150000, 1);
+INSERT INTO [gas_gasto] (id, eid, gasto, concepto, numero, fecha_ff, id_tipogasto, id_estadoTipoDocumento, id_usuario_solicitante) VALUES
+    (900, '01', 'OT-1000', 'Viáticos de la visita anterior', 41, datetime('now', 'localtime', '-30 days'), 2, 1, 1);
