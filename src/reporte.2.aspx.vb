@@ -360,7 +360,7 @@ Partial Public Class interfaces_servicio_reporte
             Dim l_int_z As Integer = 0
             Dim l_int_id_equipo = 0
             For Each itm As RepeaterItem In rpt_variables.Items
-                l_int_id_equipo = l_dtt_equipos.Rows(l_int_z)("id")
+                l_int_id_equipo = CType(itm.FindControl("hd_idEquipo"), HiddenField).Value
                 l_int_z = l_int_z + 1
                 Dim grd_atributosVariables As GridView = itm.FindControl("grd_atributosVariables")
                 For Each Fila As GridViewRow In grd_atributosVariables.Rows

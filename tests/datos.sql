@@ -122,3 +122,13 @@ INSERT INTO [gui_textoDefecto] (eid, id_campoTexto, textoDefecto, texto) VALUES
 INSERT INTO [ort_programacion] (id, eid, programacion, comentario, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion) VALUES
     (1, '01', 'Visita preventiva', 'Revisar el compresor C-100', 3, 1, 1,
      datetime(date('now', 'localtime'), '+30 minutes'), datetime(date('now', 'localtime'), '+150 minutes'), 2);
+
+-- issue 8
+-- order 800 (OT-1800): pump 800 (catalog 11, no hour meter) with component 801, which has component 802
+INSERT INTO [equ_equipo] (id, eid, equipo, id_equipo, [id_catalogo.equipo], id_estadoEquipo, id_tercero, id_tercero_servicio, id_sucursal) VALUES
+    (800, '01', 'Bomba B-800', 0, 11, 1, 2, 1, 1),
+    (801, '01', 'Motor de la bomba', 800, 11, 1, 2, 1, 1),
+    (802, '01', 'Rodamiento del motor', 801, 11, 1, 2, 1, 1);
+INSERT INTO [doc_documento] (id, eid, prefijo, documento_numero, documento, id_subtipoDocumento, id_usuario_asignado, id_estadoTipoDocumento) VALUES
+    (800, '01', 'OT', 1800, 'Revisión de la bomba B-800', 1, 1, 1);
+INSERT INTO [doc_documento.ot] (id, eid, id_equipo, id_tercero_proveedor, diagnosticoInicial) VALUES (800, '01', 800, 1, 'Vibración en el motor');

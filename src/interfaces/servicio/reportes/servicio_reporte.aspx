@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="samm_web.interfaces_servicio_reporte" AutoEventWireup="false" %>
+<%@ Page Language="C#" Inherits="samm_web.interfaces_servicio_reporte" AutoEventWireup="false" ValidateRequest="false" %>
 <%-- Vista del reporte de servicio. Los controles y sus ID siguen reporte.aspx.designer.vb; los textos los pone el código. --%>
 <!DOCTYPE html>
 <html>
@@ -257,6 +257,7 @@
             <asp:Repeater ID="rpt_variables" runat="server">
                 <ItemTemplate>
                     <div>
+                        <asp:HiddenField ID="hd_idEquipo" runat="server" Value='<%# Eval("id") %>' />
                         <asp:Label ID="lbl_nombreEquipo" runat="server" Font-Bold="true" />
                         <asp:GridView ID="grd_atributosVariables" runat="server" AutoGenerateColumns="false" ShowHeader="false" GridLines="None" OnRowDataBound="grd_atributosVariables_RowDataBound">
                             <Columns>
