@@ -187,3 +187,12 @@ INSERT INTO [cat_catalogo] (id, eid, catalogo, codigoInventario, codigo, id_subt
 INSERT INTO [cat_catalogo.otro] (id, eid, [catalogo.otro], costo, periodoalquiler) VALUES (900, '01', 'Alquiler de andamio', 150000, 1);
 INSERT INTO [gas_gasto] (id, eid, gasto, concepto, numero, fecha_ff, id_tipogasto, id_estadoTipoDocumento, id_usuario_solicitante) VALUES
     (900, '01', 'OT-1000', 'Viáticos de la visita anterior', 41, datetime('now', 'localtime', '-30 days'), 2, 1, 1);
+-- issue 8
+-- order 800 (OT-1800): pump 800 (catalog 11, no hour meter) with component 801, which has component 802
+INSERT INTO [equ_equipo] (id, eid, equipo, id_equipo, [id_catalogo.equipo], id_estadoEquipo, id_tercero, id_tercero_servicio, id_sucursal) VALUES
+    (800, '01', 'Bomba B-800', 0, 11, 1, 2, 1, 1),
+    (801, '01', 'Motor de la bomba', 800, 11, 1, 2, 1, 1),
+    (802, '01', 'Rodamiento del motor', 801, 11, 1, 2, 1, 1);
+INSERT INTO [doc_documento] (id, eid, prefijo, documento_numero, documento, id_subtipoDocumento, id_usuario_asignado, id_estadoTipoDocumento) VALUES
+    (800, '01', 'OT', 1800, 'Revisión de la bomba B-800', 1, 1, 1);
+INSERT INTO [doc_documento.ot] (id, eid, id_equipo, id_tercero_proveedor, diagnosticoInicial) VALUES (800, '01', 800, 1, 'Vibración en el motor');
