@@ -175,7 +175,7 @@ Partial Class interfaces_servicio_reporte
                 For Each row_grd As GridViewRow In grd_actividadesReportes.Rows()
                     chb_actividad = row_grd.FindControl("chb_actividad")
                     lbl_id = row_grd.FindControl("lbl_id")
-                    If dtrw_actividad("id") = lbl_id.Text Then
+                    If dtrw_actividad("id") = CType(row_grd.FindControl("lbl_valor"), Label).Text Then
                         chb_actividad.Checked = True
                     End If
                 Next

@@ -122,3 +122,20 @@ INSERT INTO [gui_textoDefecto] (eid, id_campoTexto, textoDefecto, texto) VALUES
 INSERT INTO [ort_programacion] (id, eid, programacion, comentario, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion) VALUES
     (1, '01', 'Visita preventiva', 'Revisar el compresor C-100', 3, 1, 1,
      datetime(date('now', 'localtime'), '+30 minutes'), datetime(date('now', 'localtime'), '+150 minutes'), 2);
+
+-- issue 6
+-- work order 600 (OT-1600): 50 lubrication points, more than registrosEnCheckList (50) rows once its category
+-- header is added, so only the search box shows; retired from the catalog (active 0) so the show-all list stays short.
+-- work order 601 (OT-1601): no activities.
+INSERT INTO [cat_catalogo] (id, eid, catalogo, codigoInventario, codigo, id_subtipoCatalogo)
+    WITH RECURSIVE n(i) AS (SELECT 600 UNION ALL SELECT i + 1 FROM n WHERE i < 649)
+    SELECT i, '01', 'Lubricar punto ' || (i - 599), 'LUB-' || (i - 599), NULL, 1 FROM n;
+INSERT INTO [cat_catalogo.actividad] (id, eid, [catalogo.actividad], duracionEstimada, active)
+    SELECT id, '01', catalogo, 0.1, 0 FROM [cat_catalogo] WHERE id BETWEEN 600 AND 649;
+INSERT INTO [doc_documento] (id, eid, prefijo, documento_numero, documento, id_subtipoDocumento, id_usuario_asignado, id_estadoTipoDocumento) VALUES
+    (600, '01', 'OT', 1600, 'Lubricación general de la línea de compresores', 1, 1, 1),
+    (601, '01', 'OT', 1601, 'Visita de diagnóstico sin actividades planeadas', 1, 1, 1);
+INSERT INTO [doc_documento.ot] (id, eid, id_equipo, id_tercero_proveedor, diagnosticoInicial) VALUES
+    (600, '01', 1, 1, ''), (601, '01', 1, 1, '');
+INSERT INTO [doc_itemDocumento] (id, eid, id_documento, itemDocumento, id_itemDocumento_superior, id_catalogo, cantidadPlaneado, cantidadEjecutado)
+    SELECT id, '01', 600, catalogo, 0, id, 0.1, 0 FROM [cat_catalogo] WHERE id BETWEEN 600 AND 649;
