@@ -106,7 +106,7 @@ Public NotInheritable Class Equipo
     ''' <summary>
     ''' Los atributos de la lista de chequeo con lo guardado para el equipo en la OT (equ_equipoAtributo
     ''' con esa lista): id (0 si nada), id_atributo, cat_atributo_atributo, cat_atributo_id_seccionAtributo,
-    ''' cat_atributo_id_tipoAtributo, valor (texto guardado; en listas el id de la opción; en casillas
+    ''' cat_atributo_id_tipoAtributo, valor (texto guardado, en listas el detalle; en casillas
     ''' los ids de las opciones unidos con "|"), valordefecto, pruebaCheckList_atributo, obligatorio, id_opcionatributo.
     ''' </summary>
     Public Shared Function f_dtt_variablesChecklist(p_int_id_equipo As Integer, p_int_id_ot As Integer, p_str_eid As String, p_int_id_lista As Integer) As DataTable
@@ -115,7 +115,6 @@ Public NotInheritable Class Equipo
             "select ifnull((select min(g.id) from guardado g where g.id_atributo = t.id_atributo), 0) as id, t.id_atributo, t.cat_atributo_atributo, " &
             "  t.cat_atributo_id_seccionAtributo, t.cat_atributo_id_tipoAtributo, " &
             "  case when t.cat_atributo_id_tipoAtributo = 5 then ifnull((select group_concat(g.id_opcionAtributo, '|') from guardado g where g.id_atributo = t.id_atributo), '') " &
-            "       when t.cat_atributo_id_tipoAtributo in (4, 9, 10) then ifnull((select cast(g.id_opcionAtributo as text) from guardado g where g.id_atributo = t.id_atributo order by g.id limit 1), '') " &
             "       else ifnull((select g.equipoAtributo from guardado g where g.id_atributo = t.id_atributo order by g.id desc limit 1), '') end as valor, " &
             "  ifnull(t.cat_atributo_valorDefecto, '') as valordefecto, ifnull(t.pruebaCheckList_atributo, '') as pruebaCheckList_atributo, t.obligatorio, " &
             "  ifnull((select g.id_opcionAtributo from guardado g where g.id_atributo = t.id_atributo order by g.id limit 1), 0) as id_opcionatributo " &

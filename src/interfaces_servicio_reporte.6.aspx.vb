@@ -76,7 +76,7 @@ Partial Public Class interfaces_servicio_reporte
                         rev_numerico.Enabled = False
                         ' The fourth argument is 0 when no row of the whole bound table has id>0,
                         ' and 1 otherwise, so every row gets the same flag.
-                        s_bindControl(CType(e.Row.DataItem, DataRowView).Row.Item("id_atributo"), drp_lista, CType(e.Row.DataItem, DataRowView).Row.Item("pruebaCheckList_atributo"), IIf(CType(e.Row.DataItem, DataRowView).Row.Table.Select("id>0").Length = 0, 0, 1), CType(e.Row.DataItem, DataRowView).Row.Item("valor"))
+                        s_bindControl(CType(e.Row.DataItem, DataRowView).Row.Item("id_atributo"), drp_lista, CType(e.Row.DataItem, DataRowView).Row.Item("pruebaCheckList_atributo"), IIf(CType(e.Row.DataItem, DataRowView).Row.Table.Select("id>0").Length = 0, 0, 1), CType(e.Row.DataItem, DataRowView).Row.Item("id_opcionatributo"))
                         drp_lista.CssClass = "form-control"
                         drp_checkBox.Visible = False
                         txt_valor.Visible = False
@@ -186,15 +186,15 @@ Partial Public Class interfaces_servicio_reporte
             End If
 
             ' This runs after the Select and replaces whatever text any branch put in a visible
-            ' txt_valor, so the date split, the number conversion and the text value set above do
-            ' not survive here.
+            ' txt_valor, so the number conversion and the text value set above do not survive
+            ' here; a saved date keeps the split above (txt_hora is visible only for dates).
             If txt_valor.Visible Then
                 ' An id of "0", or an empty id (DBNull.ToString gives ""), marks a row with no
                 ' saved value yet; it shows valordefecto instead of valor. Both columns must not
                 ' be DBNull, since assigning DBNull to Text throws InvalidCastException.
                 If CType(e.Row.DataItem, DataRowView).Row.Item("id").ToString = "0" Or String.IsNullOrEmpty(CType(e.Row.DataItem, DataRowView).Row.Item("id").ToString) Then
                     txt_valor.Text = CType(e.Row.DataItem, DataRowView).Row.Item("valordefecto")
-                Else
+                ElseIf Not txt_hora.Visible Then
                     txt_valor.Text = CType(e.Row.DataItem, DataRowView).Row.Item("valor")
                 End If
             End If

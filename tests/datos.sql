@@ -122,3 +122,30 @@ INSERT INTO [gui_textoDefecto] (eid, id_campoTexto, textoDefecto, texto) VALUES
 INSERT INTO [ort_programacion] (id, eid, programacion, comentario, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion) VALUES
     (1, '01', 'Visita preventiva', 'Revisar el compresor C-100', 3, 1, 1,
      datetime(date('now', 'localtime'), '+30 minutes'), datetime(date('now', 'localtime'), '+150 minutes'), 2);
+
+-- issue 7
+-- checklists offered: order 700 (OT-1700) on equipment 700 of catalog 11, which defines no checklist, so every
+-- active list is offered (700 is inactive); order 701 (OT-1701) has list 2 attached; order 702 (OT-1702) has list 1
+-- attached with values stored; company '07' (tecnico700, order 703) has no checklist at all
+INSERT INTO [cat_pruebaCheckList] (id, eid, active, pruebaCheckList) VALUES (700, '01', 0, 'Lista retirada');
+INSERT INTO [equ_equipo] (id, eid, equipo, id_equipo, [id_catalogo.equipo], id_estadoEquipo, id_tercero, id_tercero_servicio, id_sucursal, horometroActual, ultimaLectura_fh) VALUES
+    (700, '01', 'Motor M-700', 0, 11, 1, 2, 1, 1, NULL, NULL),
+    (701, '01', 'Compresor C-701', 0, 10, 1, 2, 1, 1, 500, datetime('now', 'localtime', '-7 days')),
+    (702, '07', 'Bomba B-702', 0, 11, 1, NULL, NULL, 1, NULL, NULL);
+INSERT INTO [doc_documento] (id, eid, prefijo, documento_numero, documento, id_subtipoDocumento, id_usuario_asignado, id_estadoTipoDocumento) VALUES
+    (700, '01', 'OT', 1700, 'Revisión del motor M-700', 1, 1, 1),
+    (701, '01', 'OT', 1701, 'Prueba de arranque del compresor C-701', 1, 1, 1),
+    (702, '01', 'OT', 1702, 'Inspección del compresor C-701', 1, 1, 1),
+    (703, '07', 'OT', 1703, 'Revisión de la bomba B-702', 1, 700, 1);
+INSERT INTO [doc_documento.ot] (id, eid, id_equipo, id_tercero_proveedor, diagnosticoInicial) VALUES
+    (700, '01', 700, 1, ''), (701, '01', 701, 1, ''), (702, '01', 701, 1, ''), (703, '07', 702, 0, '');
+INSERT INTO [doc_documento.ot_pruebaCheckList] (id, eid, [id_documento.ot], id_pruebaCheckList) VALUES (700, '01', 701, 2), (701, '01', 702, 1);
+INSERT INTO [equ_equipoAtributo] (id, eid, id_equipo, id_atributo, id_opcionAtributo, equipoAtributo, fecha_ff, [id_documento.ot], id_reporteTecnico, id_pruebaCheckList) VALUES
+    (700, '01', 701, 1, 0, 'Limpio', datetime('now', 'localtime', '-2 days'), 702, 0, 1),
+    (701, '01', 701, 4, 3, 'Rotas', datetime('now', 'localtime', '-2 days'), 702, 0, 1),
+    (702, '01', 701, 5, 6, '', datetime('now', 'localtime', '-2 days'), 702, 0, 1),
+    (703, '01', 701, 2, 0, '88', datetime('now', 'localtime', '-2 days'), 702, 0, 1);
+INSERT INTO [seg_usuario] (id, eid, usuario, nombre, id_grupo, id_cargo, id_rol, habilitado) VALUES (700, '07', 'tecnico700', 'Pedro Ruiz', 700, 1, 1, 1);
+INSERT INTO [gen_config] (eid, modulo, config, valor, descripcion) VALUES
+    ('07', 'ots', 'documentoparaot', '1,2', 'Secciones del reporte de servicio'),
+    ('07', 'ots', 'registrosEnCheckList', '50', 'Máximo de registros mostrados en una lista');

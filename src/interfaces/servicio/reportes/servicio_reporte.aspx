@@ -142,7 +142,7 @@
                             <asp:TextBox ID="txt_valor" runat="server" />
                             <asp:TextBox ID="txt_hora" runat="server" />
                             <asp:DropDownList ID="drp_valor" runat="server" />
-                            <asp:CheckBoxList ID="chb_valor" runat="server" RepeatLayout="Flow" />
+                            <asp:CheckBoxList ID="chb_valor" runat="server" RepeatLayout="Flow" ClientIDMode="AutoID" />
                             <asp:TextBox ID="txtDescList" runat="server" />
                             <asp:TextBox ID="txt_valorVariables" runat="server" Visible="false" />
                             <asp:RequiredFieldValidator ID="rfv_texto" runat="server" ControlToValidate="txt_valor" ValidationGroup="atr" Display="Dynamic" Text="*" ErrorMessage="Dato obligatorio" CssClass="mensaje-error" Enabled="false" />

@@ -1,0 +1,152 @@
+' Pruebas de la lista de chequeo del reporte de servicio (drp_chequeo, grd_chequeo y su guardado).
+<Collection("sitio")>
+Public Class ChequeoPruebas
+    Private Const c_str_pagina As String = "/interfaces/servicio/reportes/servicio_reporte.aspx"
+    Private Const c_str_fila As String = "grd_chequeo$ctl0"
+    Private ReadOnly m_sit As Sitio
+
+    Public Sub New(p_sit As Sitio)
+        m_sit = p_sit
+    End Sub
+
+    ' El input/select/textarea de la última página con ese name, decodificado.
+    Private Function f_str_control(p_str_nombre As String) As String
+        Dim l_mt As Match = Regex.Match(m_sit.Pagina, "<(input|select|textarea)\b[^>]*\bname=""" & Regex.Escape(p_str_nombre) & """[^>]*>(?:.*?</\1>)?", RegexOptions.Singleline)
+        Return If(l_mt.Success, WebUtility.HtmlDecode(l_mt.Value), "")
+    End Function
+
+    ' El control de la fila p_str (número de fila y nombre) de grd_chequeo.
+    Private Function f_str_fila(p_str As String) As String
+        Return f_str_control(c_str_fila & p_str)
+    End Function
+
+    ' Los valores de las opciones elegidas de un select.
+    Private Shared Function f_str_elegidas(p_str_select As String) As String
+        Return String.Join(",", Regex.Matches(p_str_select, "<option selected=""selected"" value=""(\d+)""").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
+    End Function
+
+    ' Elige la lista p_str_lista en drp_chequeo (postback).
+    Private Function f_str_elegir(p_str_lista As String) As String
+        Return m_sit.Enviar("drp_chequeo", New Dictionary(Of String, String) From {{"drp_chequeo", p_str_lista}})
+    End Function
+
+    ' El contenido de msg_Error en la última página.
+    Private Function f_str_mensaje() As String
+        Return Regex.Match(m_sit.Pagina, "id=""msg_Error""[^>]*>(.*?)</ul>", RegexOptions.Singleline).Groups(1).Value
+    End Function
+
+    ' Las opciones marcadas de la lista de casillas de la fila 5 (Elementos revisados).
+    Private Function f_str_marcadas() As String
+        Return String.Join(",", Enumerable.Range(0, 3).Select(Function(i) f_str_fila("5$chb_valor$" & i)).Where(Function(t) t.Contains("checked")).Select(Function(t) Regex.Match(t, "value=""(\d+)""").Groups(1).Value))
+    End Function
+
+    ' Abre la orden 1, marca una actividad; los campos de un reporte de ayer de p_int_hora a una hora más.
+    Private Function f_dic_reporte(p_int_hora As Integer) As Dictionary(Of String, String)
+        m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
+        m_sit.Enviar("grd_actividadesReportes$ctl02$chb_actividad", New Dictionary(Of String, String) From {{"grd_actividadesReportes$ctl02$chb_actividad", "on"}})
+        Dim l_str_dia As String = DateTime.Today.AddDays(-1).ToString("dd/MM/yyyy")
+        Return New Dictionary(Of String, String) From {
+            {"txt_trabajos", "Revisión completa"}, {"txt_inicio", l_str_dia}, {"txt_horaInicio", p_int_hora & ":00"}, {"txt_fin", l_str_dia},
+            {"txt_horaFin", (p_int_hora + 1) & ":00"}, {"txt_horometro", CStr(1300 + p_int_hora)}, {"drp_canalServicio", "1"}}
+    End Function
+
+    <Fact>
+    Public Sub OfreceLasListasSegunLaOrden()
+        m_sit.NuevaSesion()
+        ' the catalog's own lists, the first one loaded
+        m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
+        Assert.Equal("1", f_str_elegidas(f_str_control("drp_chequeo")))
+        Assert.Contains(">Prueba de arranque<", f_str_control("drp_chequeo"))
+        ' catalog 11 defines none: every active list, none chosen
+        Dim l_str As String = m_sit.Abrir(c_str_pagina & "?idot=700")
+        Assert.Matches(">Inspección de compresor<[\s\S]*>Prueba de arranque<", f_str_control("drp_chequeo"))
+        Assert.DoesNotContain("Lista retirada", f_str_control("drp_chequeo"))
+        Assert.DoesNotContain("id=""grd_chequeo""", l_str)
+        ' the list attached to the order, loaded
+        m_sit.Abrir(c_str_pagina & "?idot=701")
+        Assert.Equal("2", f_str_elegidas(f_str_control("drp_chequeo")))
+        Assert.DoesNotContain("Inspección de compresor", f_str_control("drp_chequeo"))
+        Assert.Contains("valinumero", f_str_fila("3$txt_valor"))
+        ' no list at all (company 07): the section hides
+        m_sit.NuevaSesion()
+        l_str = m_sit.Abrir(c_str_pagina & "?idot=703", "tecnico700")
+        Assert.DoesNotContain("drp_chequeo", l_str)
+    End Sub
+
+    <Fact>
+    Public Sub ElegirUnaListaMuestraSusCamposYValores()
+        m_sit.NuevaSesion()
+        ' order 1, nothing stored: an input per type with the defaults
+        Dim l_str As String = m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
+        Assert.Contains("form_datetime", f_str_fila("3$txt_valor"))
+        Assert.NotEqual("", f_str_fila("3$txt_hora"))
+        Assert.Equal("1", f_str_elegidas(f_str_fila("4$drp_valor")))
+        Assert.Equal("4,5", f_str_marcadas())
+        Assert.StartsWith("<textarea", f_str_fila("6$txt_valor"))
+        Assert.Contains("valinumero", f_str_fila("7$txt_valor"))
+        Assert.Equal("10", f_str_elegidas(f_str_fila("9$drp_valor")))
+        ' order 702 holds values of its list: choosing it shows them
+        l_str = m_sit.Abrir(c_str_pagina & "?idot=702")
+        Assert.Contains("ya fue registrada", l_str)
+        l_str = f_str_elegir("1")
+        Assert.Contains("ya fue registrada", l_str)
+        Assert.Contains("value=""Limpio""", f_str_fila("2$txt_valor"))
+        Assert.Equal("3", f_str_elegidas(f_str_fila("4$drp_valor")))
+        Assert.Contains("value=""Rotas""", f_str_fila("4$txtDescList"))
+        Assert.Equal("6", f_str_marcadas())
+        Assert.Contains("value=""88""", f_str_fila("7$txt_valor"))
+    End Sub
+
+    <Fact>
+    Public Sub GuardarElReporteGuardaLaLista()
+        Sitio.NuevaBaseSitio()
+        m_sit.NuevaSesion()
+        Dim l_dic As Dictionary(Of String, String) = f_dic_reporte(8)
+        Dim l_dic_lista As New Dictionary(Of String, String) From {{"2$txt_valor", "Sin novedad"}, {"3$txt_valor", "01/02/2024"}, {"3$txt_hora", "10:30"},
+            {"4$drp_valor", "2"}, {"4$txtDescList", "Gastadas"}, {"5$chb_valor$0", Nothing}, {"5$chb_valor$2", "6"}, {"6$txt_valor", "Nada"}, {"7$txt_valor", "95"}}
+        For Each l_kv In l_dic_lista
+            l_dic(c_str_fila & l_kv.Key) = l_kv.Value
+        Next
+        m_sit.Enviar("lnk_guardar", l_dic)
+        Assert.EndsWith("/forms/doc/doc_documento_ot.aspx?id=1", m_sit.Redireccion)
+        ' the list is now the order's, with its values
+        m_sit.Abrir(c_str_pagina & "?idot=1")
+        Assert.DoesNotContain("Prueba de arranque", f_str_control("drp_chequeo"))
+        Dim l_str As String = f_str_elegir("1")
+        Assert.Contains("ya fue registrada", l_str)
+        Assert.Contains("value=""Sin novedad""", f_str_fila("2$txt_valor"))
+        Assert.Contains("value=""01/02/2024""", f_str_fila("3$txt_valor"))
+        Assert.Contains("value=""10:30""", f_str_fila("3$txt_hora"))
+        Assert.Equal("2", f_str_elegidas(f_str_fila("4$drp_valor")))
+        Assert.Contains("value=""Gastadas""", f_str_fila("4$txtDescList"))
+        Assert.Equal("5,6", f_str_marcadas())
+        Assert.Contains("value=""95""", f_str_fila("7$txt_valor"))
+        ' a second report: the unticked option is dropped, the ticked one added
+        l_dic = f_dic_reporte(10)
+        f_str_elegir("1")
+        l_dic(c_str_fila & "5$chb_valor$0") = "4"
+        l_dic(c_str_fila & "5$chb_valor$1") = Nothing
+        m_sit.Enviar("lnk_guardar", l_dic)
+        Assert.EndsWith("/forms/doc/doc_documento_ot.aspx?id=1", m_sit.Redireccion)
+        m_sit.Abrir(c_str_pagina & "?idot=1")
+        f_str_elegir("1")
+        Assert.Equal("4,6", f_str_marcadas())
+    End Sub
+
+    <Fact>
+    Public Sub ListaIncompletaOSinElegirNoSeGuarda()
+        Sitio.NuevaBaseSitio()
+        m_sit.NuevaSesion()
+        ' the mandatory pressure (row 7) left empty
+        Dim l_dic As Dictionary(Of String, String) = f_dic_reporte(8)
+        m_sit.Enviar("lnk_guardar", l_dic)
+        Assert.Null(m_sit.Redireccion)
+        Assert.Contains("<li>Lista de chequeo</li>", f_str_mensaje())
+        ' no list chosen: signing creates the report and tells to choose one
+        f_str_elegir("0")
+        m_sit.Enviar("lnk_firmar", l_dic)
+        Assert.Contains("Seleccione una lista de chequeo.", WebUtility.HtmlDecode(f_str_mensaje()))
+        m_sit.Abrir(c_str_pagina & "?idot=1")
+        Assert.Contains("Prueba de arranque", f_str_control("drp_chequeo"))
+    End Sub
+End Class
