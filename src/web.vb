@@ -1,10 +1,5 @@
 ' Capa web del sitio: usuario y empresa de la sesión, textos de recursos globales, preferencias
 ' por usuario, base de los formularios y serialización de tablas a JSON.
-Imports System.Collections.Generic
-Imports System.Configuration
-Imports System.Data.Common
-Imports System.Web
-Imports System.Web.Script.Serialization
 
 Public Module web
 
@@ -46,15 +41,10 @@ Public Module web
         If l_dic Is Nothing Then
             l_dic = New Dictionary(Of String, String)
             Using l_cnn As DbConnection = capadatos.samm_datos.registro.f_cnn_conexion()
-                Using l_cmd As DbCommand = l_cnn.CreateCommand()
-                    l_cmd.CommandText = "select llave, valor from seg_preferencia where active = 1 and id_usuario = @id_usuario"
-                    s_agregarParametro(l_cmd, "@id_usuario", f_int_usuarioActual())
-                    Using l_rdr As DbDataReader = l_cmd.ExecuteReader()
-                        While l_rdr.Read()
-                            l_dic(Convert.ToString(l_rdr("llave"))) = Convert.ToString(l_rdr("valor"))
-                        End While
-                    End Using
-                End Using
+                For Each l_drw As DataRow In capadatos.samm_datos.registro.f_dtt_ejecutar(l_cnn, Nothing, "select llave, valor from seg_preferencia where active = 1 and id_usuario = @id_usuario",
+                                                                     "@id_usuario", f_int_usuarioActual()).Rows
+                    l_dic(Convert.ToString(l_drw("llave"))) = Convert.ToString(l_drw("valor"))
+                Next
             End Using
             HttpContext.Current.Session("preferencias") = l_dic
         End If
@@ -64,17 +54,9 @@ Public Module web
 
     Public Sub s_guardarPreferencia(p_str_llave As String, p_str_valor As String)
         Using l_cnn As DbConnection = capadatos.samm_datos.registro.f_cnn_conexion()
-            Using l_cmd As DbCommand = l_cnn.CreateCommand()
-                l_cmd.CommandText = "update seg_preferencia set valor = @valor, active = 1 where id_usuario = @id_usuario and llave = @llave"
-                s_agregarParametro(l_cmd, "@valor", p_str_valor)
-                s_agregarParametro(l_cmd, "@id_usuario", f_int_usuarioActual())
-                s_agregarParametro(l_cmd, "@llave", p_str_llave)
-                If l_cmd.ExecuteNonQuery() = 0 Then
-                    l_cmd.CommandText = "insert into seg_preferencia (eid, active, id_usuario, llave, valor) values (@eid, 1, @id_usuario, @llave, @valor)"
-                    s_agregarParametro(l_cmd, "@eid", f_str_empresaActual())
-                    l_cmd.ExecuteNonQuery()
-                End If
-            End Using
+            capadatos.samm_datos.registro.f_dtt_ejecutar(l_cnn, Nothing, "delete from seg_preferencia where id_usuario = @id_usuario and llave = @llave; " &
+                                    "insert into seg_preferencia (eid, id_usuario, llave, valor) values (@eid, @id_usuario, @llave, @valor)",
+                                    "@eid", f_str_empresaActual(), "@id_usuario", f_int_usuarioActual(), "@llave", p_str_llave, "@valor", p_str_valor)
         End Using
     End Sub
 
@@ -82,13 +64,6 @@ Public Module web
         If p_int_codigo <= 0 Then Return ""
         Return "<li>" & f_str_textoDesdeArchivoRecurso("res_mensajes", "cruceProgramacion") & "</li>"
     End Function
-
-    Private Sub s_agregarParametro(p_cmd As DbCommand, p_str_nombre As String, p_obj_valor As Object)
-        Dim l_par As DbParameter = p_cmd.CreateParameter()
-        l_par.ParameterName = p_str_nombre
-        l_par.Value = If(p_obj_valor, DBNull.Value)
-        p_cmd.Parameters.Add(l_par)
-    End Sub
 
 End Module
 
