@@ -110,7 +110,7 @@ Partial Public Class interfaces_servicio_reporte
                     End If
 
                 Case enu_config.horometro
-                    If (String.IsNullOrEmpty(txt_horometro.Text) Or String.IsNullOrEmpty(txt_inicio.Text & " " & txt_horaInicio.Text)) And Equipo.f_bol_manejaHorometro(l_obj_equipo.a_int_id_catalogo_equipo) Then
+                    If (String.IsNullOrEmpty(txt_horometro.Text) Or String.IsNullOrEmpty((txt_inicio.Text & " " & txt_horaInicio.Text).Trim)) And Equipo.f_bol_manejaHorometro(l_obj_equipo.a_int_id_catalogo_equipo) Then
                         l_str_resultado = l_str_resultado & " <br/><li>" & f_str_textoDesdeArchivoRecurso("res_mensajes", "horometrofechavacio") & "</li>"
                     ElseIf Equipo.f_bol_manejaHorometro(l_obj_equipo.a_int_id_catalogo_equipo) Then
                         Dim l_str_resultadoHorometro As String = Equipo.f_str_horometroValido(txt_horometro.Text, l_ort_documento.a_int_id_equipo, CDate(txt_inicio.Text & " " & txt_horaInicio.Text))

@@ -122,3 +122,16 @@ INSERT INTO [gui_textoDefecto] (eid, id_campoTexto, textoDefecto, texto) VALUES
 INSERT INTO [ort_programacion] (id, eid, programacion, comentario, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion) VALUES
     (1, '01', 'Visita preventiva', 'Revisar el compresor C-100', 3, 1, 1,
      datetime(date('now', 'localtime'), '+30 minutes'), datetime(date('now', 'localtime'), '+150 minutes'), 2);
+
+-- issue 11
+-- order 1100 (OT-1100) of equipment 1 for tecnico1; its subtype 1100 records auxiliary quantities
+INSERT INTO [doc_subtipoDocumento] (id, eid, subtipoDocumento, id_tipoDocumento, cantidadAuxiliar) VALUES (1100, '01', 'Mantenimiento por cantidades', 1, 1);
+INSERT INTO [doc_documento] (id, eid, prefijo, documento_numero, documento, id_subtipoDocumento, id_usuario_asignado, id_estadoTipoDocumento) VALUES
+    (1100, '01', 'OT', 1100, 'Cambio de aceite del compresor C-100', 1100, 1, 1);
+INSERT INTO [doc_documento.ot] (id, eid, id_equipo, id_tercero_proveedor, diagnosticoInicial) VALUES (1100, '01', 1, 1, 'Aceite degradado');
+INSERT INTO [doc_itemDocumento] (id, eid, id_documento, itemDocumento, id_itemDocumento_superior, id_catalogo, cantidadPlaneado, cantidadEjecutado) VALUES
+    (1100, '01', 1100, 'Cambio de aceite', 0, 2, 1, 0);
+-- an earlier report of tecnico1 on order 1100, 10/03/2025 14:00 to 16:00
+INSERT INTO [ort_reporteTecnico] (id, eid, trabajos, fecha_fh, duracion, id_usuario) VALUES (1100, '01', 'Revisión del compresor', '2025-03-10 14:00:00', 2, 1);
+INSERT INTO [ort_programacion] (id, eid, programacion, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion, id_reporteTecnico) VALUES
+    (1100, '01', 'Reporte técnico', 6, 1100, 1, '2025-03-10 14:00:00', '2025-03-10 16:00:00', 2, 1100);

@@ -399,7 +399,7 @@
             <label id="lbl_encuestado" runat="server"></label>
             <asp:TextBox ID="txt_encuestado" runat="server" />
             <label id="lbl_tipoevaluacion" runat="server"></label>
-            <asp:DropDownList ID="drp_evaluacion" runat="server" AutoPostBack="true" />
+            <asp:DropDownList ID="drp_evaluacion" runat="server" AutoPostBack="true"><asp:ListItem Text="-Seleccione-" Value="0" /></asp:DropDownList>
             <asp:DataList ID="dtlDatos" runat="server">
                 <ItemTemplate>
                     <asp:Label ID="lbl_id" runat="server" Text='<%# Eval("id") %>' Visible="false" />
