@@ -93,6 +93,11 @@ Public Class GuardarPruebas
             m_sit.Enviar("lnk_guardar", f_dic(l_str(0), l_str(1), l_str(2), l_str.Skip(3).Take(l_str.Length - 4).ToArray()))
             Assert.Contains(l_str(l_str.Length - 1), f_str_mensaje())
         Next
+        ' el diagnóstico es obligatorio cuando la columna lo es
+        f_str_consultar("pragma writable_schema=1; update sqlite_master set sql=replace(sql,'diagnostico TEXT,','diagnostico TEXT NOT NULL,') where name='ort_reporteTecnico';")
+        m_sit.Enviar("lnk_guardar", f_dic(m_str_ayer, "08:00", "09:00", "txt_diagnostico", " "))
+        Assert.Contains("Ingrese el diagnóstico.", f_str_mensaje())
+        f_str_consultar("pragma writable_schema=1; update sqlite_master set sql=replace(sql,'diagnostico TEXT NOT NULL,','diagnostico TEXT,') where name='ort_reporteTecnico';")
         m_sit.Enviar("grd_tecnicos$ctl02$lnk_eliminarTecnico", f_dic(m_str_ayer, "08:00", "09:00"))
         m_sit.Enviar("lnk_guardar", f_dic(m_str_ayer, "08:00", "09:00"))
         Assert.Contains("Seleccione al menos un técnico.", f_str_mensaje())
