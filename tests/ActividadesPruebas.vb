@@ -15,30 +15,10 @@ Public Class ActividadesPruebas
         Return l_str
     End Function
 
-    Private Shared Function f_str_bloque(p_str_pagina As String, p_str_etiqueta As String, p_str_id As String) As String
-        Dim l_mt As Match = Regex.Match(p_str_pagina, "<" & p_str_etiqueta & "\b[^>]*\bid=""" & p_str_id & """.*?</" & p_str_etiqueta & ">", RegexOptions.Singleline)
-        Return If(l_mt.Success, WebUtility.HtmlDecode(l_mt.Value), "")
-    End Function
-
-    ' La casilla (input completo) cuya etiqueta es ese texto.
-    Private Function f_str_casilla(p_str_texto As String) As String
-        Dim l_mt As Match = Regex.Match(m_sit.Pagina, "<input[^>]*type=""checkbox""[^>]*/><label for=""[^""]*"">" & Regex.Escape(p_str_texto) & "</label>")
-        Assert.True(l_mt.Success, "no checkbox " & p_str_texto)
-        Return l_mt.Value
-    End Function
-
-    ' Marca (o desmarca) la casilla de ese texto y hace su postback.
-    Private Sub s_marcar(p_str_texto As String, Optional p_bol_marcar As Boolean = True)
-        Dim l_str_casilla As String = f_str_casilla(p_str_texto)
-        Dim l_str_nombre As String = Regex.Match(l_str_casilla, "name=""([^""]+)""").Groups(1).Value
-        Dim l_mt_valor As Match = Regex.Match(l_str_casilla, "value=""([^""]*)""")
-        m_sit.Enviar(l_str_nombre, New Dictionary(Of String, String) From {{l_str_nombre, If(p_bol_marcar, If(l_mt_valor.Success, l_mt_valor.Groups(1).Value, "on"), Nothing)}})
-    End Sub
-
     ' Filas de grd_tiempos: "actividad inicio fin duración".
     Private Function f_lst_tiempos() As List(Of String)
         Dim l_lst As New List(Of String)
-        For Each l_mt As Match In Regex.Matches(f_str_bloque(m_sit.Pagina, "table", "grd_tiempos"), "lbl_actividad[^>]*>([^<]*)</span>(.*?)</tr>", RegexOptions.Singleline)
+        For Each l_mt As Match In Regex.Matches(m_sit.f_str_bloque("table", "grd_tiempos", False), "lbl_actividad[^>]*>([^<]*)</span>(.*?)</tr>", RegexOptions.Singleline)
             l_lst.Add(l_mt.Groups(1).Value & String.Concat(Regex.Matches(l_mt.Groups(2).Value, "type=""text"" value=""([^""]*)""").Cast(Of Match)().Select(Function(v) " " & v.Groups(1).Value)))
         Next
         Return l_lst
@@ -49,24 +29,25 @@ Public Class ActividadesPruebas
     End Function
 
     Private Function f_str_mensaje() As String
-        Return Regex.Replace(f_str_bloque(m_sit.Pagina, "div", "lbl_tiemposMsg"), "<[^>]*>", "").Trim()
+        Return Regex.Replace(m_sit.f_str_bloque("div", "lbl_tiemposMsg"), "<[^>]*>", "").Trim()
     End Function
 
     Private Sub s_fechas()
-        m_sit.Enviar("txt_fin", New Dictionary(Of String, String) From {{"txt_inicio", "15/12/2025"}, {"txt_horaInicio", "08:00"}, {"txt_fin", "15/12/2025"}, {"txt_horaFin", "12:00"}})
+        m_sit.Enviar("txt_fin", Sitio.f_dic("txt_inicio", "15/12/2025", "txt_horaInicio", "08:00", "txt_fin", "15/12/2025", "txt_horaFin", "12:00"))
     End Sub
 
     <Fact>
     Public Sub ListaDeActividadesSegunLaOrden()
-        Dim l_str_grilla As String = f_str_bloque(f_str_abrir(1), "table", "grd_actividadesReportes")
+        f_str_abrir(1)
+        Dim l_str_grilla As String = m_sit.f_str_bloque("table", "grd_actividadesReportes")
         Assert.Matches("disabled=""disabled""[^>]*/><label[^>]*>Preventivo</label>", l_str_grilla)
         Assert.Matches("font-weight: bold[^>]*><input[^>]*disabled=""disabled""[^>]*/><label[^>]*>Correctivo</label>", l_str_grilla)
-        Assert.DoesNotContain("disabled", f_str_casilla("Inspección general"))
+        Assert.DoesNotContain("disabled", m_sit.f_str_casilla("Inspección general"))
         Assert.True(l_str_grilla.IndexOf(">Preventivo<") < l_str_grilla.IndexOf(">Inspección general<"))
         Assert.DoesNotContain("id=""txt_actividades""", m_sit.Pagina)
 
         f_str_abrir(600)
-        Assert.Equal("", f_str_bloque(m_sit.Pagina, "table", "grd_actividadesReportes"))
+        Assert.Equal("", m_sit.f_str_bloque("table", "grd_actividadesReportes", False))
         Assert.Contains("id=""txt_actividades""", m_sit.Pagina)
         Assert.Contains("búsquelas en el campo de actividades", f_str_mensaje())
 
@@ -78,24 +59,24 @@ Public Class ActividadesPruebas
     Public Sub MarcarYDesmarcarActividades()
         f_str_abrir(1)
         s_fechas()
-        s_marcar("Inspección general")
+        m_sit.f_str_marcar("Inspección general")
         Assert.Equal({"Inspección general 08:00 12:00 4"}, f_lst_tiempos())
-        m_sit.Enviar("cbl_selecTodo", New Dictionary(Of String, String) From {{"cbl_selecTodo", "on"}})
+        m_sit.Enviar("cbl_selecTodo", Sitio.f_dic("cbl_selecTodo", "on"))
         Assert.Equal({"Inspección general", "Reparación de válvula", "Cambio de aceite"}, f_lst_nombres())
-        s_marcar("Cambio de aceite", False)
+        m_sit.f_str_marcar("Cambio de aceite", False)
         Assert.Equal({"Inspección general", "Reparación de válvula"}, f_lst_nombres())
         m_sit.Enviar("grd_tiempos$ctl03$imb_eliminar")
         Assert.Equal({"Inspección general 08:00 12:00 4"}, f_lst_tiempos())
-        Assert.DoesNotContain("checked", f_str_casilla("Reparación de válvula"))
+        Assert.DoesNotContain("checked", m_sit.f_str_casilla("Reparación de válvula"))
 
         ' todo el catálogo: lo ya elegido sigue marcado; al volver, la grilla lo marca y nada se pierde
-        m_sit.Enviar("cbl_mostrarTodo", New Dictionary(Of String, String) From {{"cbl_mostrarTodo", "on"}})
-        Assert.Contains("checked", f_str_casilla("Inspección general"))
-        s_marcar("Visita fija")
+        m_sit.Enviar("cbl_mostrarTodo", Sitio.f_dic("cbl_mostrarTodo", "on"))
+        Assert.Contains("checked", m_sit.f_str_casilla("Inspección general"))
+        m_sit.f_str_marcar("Visita fija")
         Assert.Equal({"Inspección general 08:00 10:00 2", "Visita fija 10:00 12:00 2"}, f_lst_tiempos())
-        m_sit.Enviar("cbl_mostrarTodo", New Dictionary(Of String, String) From {{"cbl_mostrarTodo", Nothing}})
-        Assert.Contains("checked", f_str_casilla("Inspección general"))
-        s_marcar("Cambio de aceite")
+        m_sit.Enviar("cbl_mostrarTodo", Sitio.f_dic("cbl_mostrarTodo", Nothing))
+        Assert.Contains("checked", m_sit.f_str_casilla("Inspección general"))
+        m_sit.f_str_marcar("Cambio de aceite")
         Assert.Equal({"Inspección general", "Visita fija", "Cambio de aceite"}, f_lst_nombres())
     End Sub
 
@@ -105,7 +86,7 @@ Public Class ActividadesPruebas
         s_fechas()
         Assert.Contains("autocompletarControl('txt_actividades'", m_sit.Pagina)
         For Each l_str_valor As String In {"LUB-3|actividadesReporteUnificado|Lubricar punto 3", "LUB-5|actividadesReporteUnificado|Lubricar punto 5", "LUB-3|actividadesReporteUnificado|Lubricar punto 3"}
-            m_sit.Enviar("hActividad", New Dictionary(Of String, String) From {{"hActividad", l_str_valor}})
+            m_sit.Enviar("hActividad", Sitio.f_dic("hActividad", l_str_valor))
         Next
         Assert.Equal({"Lubricar punto 3 08:00 10:00 2", "Lubricar punto 5 10:00 12:00 2"}, f_lst_tiempos())
         m_sit.Enviar("grd_tiempos$ctl02$imb_eliminar")
@@ -115,23 +96,24 @@ Public Class ActividadesPruebas
     <Fact>
     Public Sub TiemposDeLasActividades()
         f_str_abrir(1)
-        s_marcar("Inspección general")
-        s_marcar("Cambio de aceite")
+        m_sit.f_str_marcar("Inspección general")
+        m_sit.f_str_marcar("Cambio de aceite")
         Assert.Equal("No se pudo calcular la duración: ingrese la fecha y hora de inicio y de fin.", f_str_mensaje())
         Assert.Empty(f_lst_tiempos())
         s_fechas()
         Assert.Equal({"Inspección general 08:00 10:00 2", "Cambio de aceite 10:00 12:00 2"}, f_lst_tiempos())
-        m_sit.Enviar("grd_tiempos$ctl02$btn_actualizarTiempo", New Dictionary(Of String, String) From {{"grd_tiempos$ctl02$txt_duracion", "3"}})
+        m_sit.Enviar("grd_tiempos$ctl02$btn_actualizarTiempo", Sitio.f_dic("grd_tiempos$ctl02$txt_duracion", "3"))
         Assert.Equal({"Inspección general 08:00 11:00 3", "Cambio de aceite 11:00 12:00 1"}, f_lst_tiempos())
-        m_sit.Enviar("grd_tiempos$ctl03$btn_actualizarTiempo", New Dictionary(Of String, String) From {{"grd_tiempos$ctl03$txt_horaFinActividad", "10:00"}})
+        m_sit.Enviar("grd_tiempos$ctl03$btn_actualizarTiempo", Sitio.f_dic("grd_tiempos$ctl03$txt_horaFinActividad", "10:00"))
         Assert.Equal("Este cambio es ilogico", f_str_mensaje())
-        m_sit.Enviar("imb_actualizar", New Dictionary(Of String, String) From {{"grd_tiempos$ctl02$txt_duracion", "-1"}})
+        m_sit.Enviar("imb_actualizar", Sitio.f_dic("grd_tiempos$ctl02$txt_duracion", "-1"))
         Assert.Equal("La duración de una actividad no puede ser negativa.", f_str_mensaje())
         Assert.Equal({"Inspección general 08:00 11:00 3", "Cambio de aceite 11:00 12:00 1"}, f_lst_tiempos())
     End Sub
 
     <Fact>
     Public Sub TempariosDeLaOrden()
-        Assert.Matches("<label id=""lbl_tempario_ot_0""[^>]*>Preventivo compresor: 2 h</label>", f_str_bloque(f_str_abrir(1), "div", "div_menu"))
+        f_str_abrir(1)
+        Assert.Matches("<label id=""lbl_tempario_ot_0""[^>]*>Preventivo compresor: 2 h</label>", m_sit.f_str_bloque("div", "div_menu"))
     End Sub
 End Class

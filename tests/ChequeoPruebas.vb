@@ -27,12 +27,7 @@ Public Class ChequeoPruebas
 
     ' Elige la lista p_str_lista en drp_chequeo (postback).
     Private Function f_str_elegir(p_str_lista As String) As String
-        Return m_sit.Enviar("drp_chequeo", New Dictionary(Of String, String) From {{"drp_chequeo", p_str_lista}})
-    End Function
-
-    ' El contenido de msg_Error en la última página.
-    Private Function f_str_mensaje() As String
-        Return Regex.Match(m_sit.Pagina, "id=""msg_Error""[^>]*>(.*?)</ul>", RegexOptions.Singleline).Groups(1).Value
+        Return m_sit.Enviar("drp_chequeo", Sitio.f_dic("drp_chequeo", p_str_lista))
     End Function
 
     ' Las opciones marcadas de la lista de casillas de la fila 5 (Elementos revisados).
@@ -40,14 +35,9 @@ Public Class ChequeoPruebas
         Return String.Join(",", Enumerable.Range(0, 3).Select(Function(i) f_str_fila("5$chb_valor$" & i)).Where(Function(t) t.Contains("checked")).Select(Function(t) Regex.Match(t, "value=""(\d+)""").Groups(1).Value))
     End Function
 
-    ' Abre la orden 1, marca una actividad; los campos de un reporte de ayer de p_int_hora a una hora más.
-    Private Function f_dic_reporte(p_int_hora As Integer) As Dictionary(Of String, String)
-        m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
-        m_sit.Enviar("grd_actividadesReportes$ctl02$chb_actividad", New Dictionary(Of String, String) From {{"grd_actividadesReportes$ctl02$chb_actividad", "on"}})
-        Dim l_str_dia As String = DateTime.Today.AddDays(-1).ToString("dd/MM/yyyy")
-        Return New Dictionary(Of String, String) From {
-            {"txt_trabajos", "Revisión completa"}, {"txt_inicio", l_str_dia}, {"txt_horaInicio", p_int_hora & ":00"}, {"txt_fin", l_str_dia},
-            {"txt_horaFin", (p_int_hora + 1) & ":00"}, {"txt_horometro", CStr(1300 + p_int_hora)}, {"drp_canalServicio", "1"}}
+    ' Los pares (fila y nombre de grd_chequeo, valor) con el nombre completo.
+    Private Shared Function f_arr_lista(ParamArray p_arr_pares() As String) As String()
+        Return p_arr_pares.Select(Function(p_str, p_int) If(p_int Mod 2 = 0, c_str_fila & p_str, p_str)).ToArray()
     End Function
 
     <Fact>
@@ -101,14 +91,9 @@ Public Class ChequeoPruebas
     Public Sub GuardarElReporteGuardaLaLista()
         Sitio.NuevaBaseSitio()
         m_sit.NuevaSesion()
-        Dim l_dic As Dictionary(Of String, String) = f_dic_reporte(8)
-        Dim l_dic_lista As New Dictionary(Of String, String) From {{"2$txt_valor", "Sin novedad"}, {"3$txt_valor", "01/02/2024"}, {"3$txt_hora", "10:30"},
-            {"4$drp_valor", "2"}, {"4$txtDescList", "Gastadas"}, {"5$chb_valor$0", Nothing}, {"5$chb_valor$2", "6"}, {"6$txt_valor", "Nada"}, {"7$txt_valor", "95"}}
-        For Each l_kv In l_dic_lista
-            l_dic(c_str_fila & l_kv.Key) = l_kv.Value
-        Next
-        m_sit.Enviar("lnk_guardar", l_dic)
-        Assert.EndsWith("/forms/doc/doc_documento_ot.aspx?id=1", m_sit.Redireccion)
+        m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
+        m_sit.s_guardar(8, f_arr_lista("2$txt_valor", "Sin novedad", "3$txt_valor", "01/02/2024", "3$txt_hora", "10:30", "4$drp_valor", "2",
+            "4$txtDescList", "Gastadas", "5$chb_valor$0", Nothing, "5$chb_valor$2", "6", "6$txt_valor", "Nada", "7$txt_valor", "95"))
         ' the list is now the order's, with its values
         m_sit.Abrir(c_str_pagina & "?idot=1")
         Assert.DoesNotContain("Prueba de arranque", f_str_control("drp_chequeo"))
@@ -122,12 +107,9 @@ Public Class ChequeoPruebas
         Assert.Equal("5,6", f_str_marcadas())
         Assert.Contains("value=""95""", f_str_fila("7$txt_valor"))
         ' a second report: the unticked option is dropped, the ticked one added
-        l_dic = f_dic_reporte(10)
+        m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
         f_str_elegir("1")
-        l_dic(c_str_fila & "5$chb_valor$0") = "4"
-        l_dic(c_str_fila & "5$chb_valor$1") = Nothing
-        m_sit.Enviar("lnk_guardar", l_dic)
-        Assert.EndsWith("/forms/doc/doc_documento_ot.aspx?id=1", m_sit.Redireccion)
+        m_sit.s_guardar(10, f_arr_lista("5$chb_valor$0", "4", "5$chb_valor$1", Nothing))
         m_sit.Abrir(c_str_pagina & "?idot=1")
         f_str_elegir("1")
         Assert.Equal("4,6", f_str_marcadas())
@@ -138,14 +120,15 @@ Public Class ChequeoPruebas
         Sitio.NuevaBaseSitio()
         m_sit.NuevaSesion()
         ' the mandatory pressure (row 7) left empty
-        Dim l_dic As Dictionary(Of String, String) = f_dic_reporte(8)
+        m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
+        Dim l_dic As Dictionary(Of String, String) = m_sit.f_dic_guardar(8, f_arr_lista("7$txt_valor", ""))
         m_sit.Enviar("lnk_guardar", l_dic)
         Assert.Null(m_sit.Redireccion)
-        Assert.Contains("<li>Lista de chequeo</li>", f_str_mensaje())
+        Assert.Contains("<li>Lista de chequeo</li>", m_sit.f_str_error())
         ' no list chosen: signing creates the report and tells to choose one
         f_str_elegir("0")
         m_sit.Enviar("lnk_firmar", l_dic)
-        Assert.Contains("Seleccione una lista de chequeo.", WebUtility.HtmlDecode(f_str_mensaje()))
+        Assert.Contains("Seleccione una lista de chequeo.", m_sit.f_str_error())
         m_sit.Abrir(c_str_pagina & "?idot=1")
         Assert.Contains("Prueba de arranque", f_str_control("drp_chequeo"))
     End Sub

@@ -3,17 +3,11 @@
 Public Class DatosPruebas
     Implements IClassFixture(Of BaseLogicaPruebas)
 
-    Private Shared Sub s_ejecutar(p_str_sql As String)
-        Using l_cnn As System.Data.Common.DbConnection = registro.f_cnn_conexion()
-            registro.f_dtt_ejecutar(l_cnn, Nothing, p_str_sql)
-        End Using
-    End Sub
-
     <Fact>
     Public Sub Consulta_filtra_por_empresa_y_admite_group_by_tras_cerrar_el_filtro()
-        s_ejecutar("insert into equ_falla (id, eid, falla) values (9001, 'T9', 'Fuga'), (9002, 'T9', 'Ruido');" &
-                   "insert into [equ_analisisFalla] (eid, [id_catalogo.equipo], id_falla, id_falla_causa) values " &
-                   "('T9', 901, 9002, 9001), ('T9', 901, 9002, 0), ('T9', 901, 9001, 0), ('T8', 901, 9001, 0)")
+        Sitio.f_dtt_consultar("insert into equ_falla (id, eid, falla) values (9001, 'T9', 'Fuga'), (9002, 'T9', 'Ruido');" &
+                              "insert into [equ_analisisFalla] (eid, [id_catalogo.equipo], id_falla, id_falla_causa) values " &
+                              "('T9', 901, 9002, 9001), ('T9', 901, 9002, 0), ('T9', 901, 9001, 0), ('T8', 901, 9001, 0)")
 
         ' La forma de s_cargarFalla: el filtro cierra su paréntesis para agregar un GROUP BY.
         Dim l_dtt As DataTable = equ_analisisFalla.f_dttequ_analisisFallas("[id_catalogo.equipo] = 901) group by (id_falla", "id_falla", "id_falla, max(equ_falla_falla) falla", "T9")
@@ -43,8 +37,8 @@ Public Class DatosPruebas
 
     <Fact>
     Public Sub Registro_devuelve_el_error_como_texto()
-        s_ejecutar("create trigger if not exists tr_prueba before update on doc_tarea when new.porcentajeAvance < 0 " &
-                   "begin select raise(abort, 'avance negativo'); end")
+        Sitio.f_dtt_consultar("create trigger if not exists tr_prueba before update on doc_tarea when new.porcentajeAvance < 0 " &
+                              "begin select raise(abort, 'avance negativo'); end")
         Dim l_obj_tarea As New doc_tarea(1)
         Assert.Equal("", l_obj_tarea.f_strInsertar("", "T9"))
 

@@ -23,32 +23,10 @@ Public Class EquipoPruebas
         Return l_mt.Groups(1).Value & "$" & p_str_control
     End Function
 
-    Private Shared Function f_str_sql(p_str_consulta As String) As String
-        Dim l_psi As New ProcessStartInfo("sqlite3", """" & Path.Combine(Sitio.Raiz, "src", "App_Data", "samm.db") & """ """ & p_str_consulta & """")
-        l_psi.UseShellExecute = False
-        l_psi.RedirectStandardOutput = True
-        Using l_prc As Process = Process.Start(l_psi)
-            Dim l_str As String = l_prc.StandardOutput.ReadToEnd()
-            l_prc.WaitForExit()
-            Return l_str.Trim()
-        End Using
-    End Function
-
     ' La orden 1 abierta con la actividad "Inspección general" marcada.
     Private Function f_str_abrirOrden() As String
         m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
-        Dim l_str_actividad As String = Regex.Match(m_sit.Pagina, "name=""([^""]+)""[^>]*><label for=""[^""]*"">Inspección general<").Groups(1).Value
-        Return m_sit.Enviar(l_str_actividad, New Dictionary(Of String, String) From {{l_str_actividad, "on"}})
-    End Function
-
-    ' Guarda el reporte completo (ayer de 08:00 a 09:00) con ese campo.
-    Private Function f_str_guardar(p_str_campo As String, p_str_valor As String) As String
-        Dim l_dic As New Dictionary(Of String, String) From {
-            {"txt_inicio", m_str_ayer}, {"txt_horaInicio", "08:00"}, {"txt_fin", m_str_ayer}, {"txt_horaFin", "09:00"},
-            {"txt_trabajos", "Revisión del equipo"}, {"drp_canalServicio", "1"}, {"txt_horometro", "1300"},
-            {f_str_campo("grd_chequeo", "hdd_idatributo", "2", "txt_valor"), "95"}}
-        l_dic(p_str_campo) = p_str_valor
-        Return WebUtility.HtmlDecode(m_sit.Enviar("lnk_guardar", l_dic))
+        Return m_sit.f_str_marcar("Inspección general")
     End Function
 
     <Fact>
@@ -65,11 +43,10 @@ Public Class EquipoPruebas
         Assert.DoesNotContain("id=""div_sec_horometro""", l_str)
 
         f_str_abrirOrden()
-        f_str_guardar(f_str_campo("rpt_componentes", "hd_idEquipo", "2", "drp_equipo_componente"), "3")
-        Assert.EndsWith("/forms/doc/doc_documento_ot.aspx?id=1", m_sit.Redireccion)
-        Assert.Equal("3", f_str_sql("select id_estadoEquipo from equ_equipo where id = 2"))
-        Assert.Equal("1", f_str_sql("select count(*) from equ_trazabilidad where id_equipo = 2 and id_estadoEquipo = 3 and id_reporteTecnico > 0"))
-        Assert.Equal("1", f_str_sql("select id_estadoEquipo from equ_equipo where id = 1"))
+        m_sit.s_guardar(8, f_str_campo("rpt_componentes", "hd_idEquipo", "2", "drp_equipo_componente"), "3")
+        Assert.Equal("3", Sitio.f_str_sql("select id_estadoEquipo from equ_equipo where id = 2"))
+        Assert.Equal("1", Sitio.f_str_sql("select count(*) from equ_trazabilidad where id_equipo = 2 and id_estadoEquipo = 3 and id_reporteTecnico > 0"))
+        Assert.Equal("1", Sitio.f_str_sql("select id_estadoEquipo from equ_equipo where id = 1"))
     End Sub
 
     <Fact>
@@ -93,18 +70,17 @@ Public Class EquipoPruebas
 
         Try
             For Each l_str_caso As String() In {({"1", "Compresor C-100"}), ({"2", "Motor M-1"})}
-                f_str_sql("update gen_config set valor = '" & l_str_caso(0) & "' where config = 'seccionVariable'")
+                Sitio.f_str_sql("update gen_config set valor = '" & l_str_caso(0) & "' where config = 'seccionVariable'")
                 l_str = f_str_entre(m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1"), "div_variables", "div_gastos")
                 Assert.Equal({l_str_caso(1)}, Regex.Matches(l_str, "lbl_nombreEquipo_\d+""[^>]*>([^<]+)<").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToArray())
             Next
             ' with components only, the motor's reading is stored for the motor
             f_str_abrirOrden()
-            f_str_guardar(f_str_campo("rpt_variables\$ctl\d+\$grd_atributosVariables", "hdd_id", "11", "txt_valorVariables"), "21")
-            Assert.EndsWith("/forms/doc/doc_documento_ot.aspx?id=1", m_sit.Redireccion)
-            Assert.Equal("2|1", f_str_sql("select id_equipo, [id_documento.ot] from equ_equipoAtributo where id_atributo = 11 and equipoAtributo = '21' and id_reporteTecnico > 0"))
+            m_sit.s_guardar(8, f_str_campo("rpt_variables\$ctl\d+\$grd_atributosVariables", "hdd_id", "11", "txt_valorVariables"), "21")
+            Assert.Equal("2|1", Sitio.f_str_sql("select id_equipo, [id_documento.ot] from equ_equipoAtributo where id_atributo = 11 and equipoAtributo = '21' and id_reporteTecnico > 0"))
             Assert.Contains("<label>Último:</label></td><td>  21 </td>", f_str_entre(m_sit.Abrir(c_str_pagina & "?idot=1"), "div_variables", "div_gastos"))
         Finally
-            f_str_sql("update gen_config set valor = '0' where config = 'seccionVariable'")
+            Sitio.f_str_sql("update gen_config set valor = '0' where config = 'seccionVariable'")
         End Try
     End Sub
 
@@ -114,13 +90,14 @@ Public Class EquipoPruebas
         m_sit.NuevaSesion()
         Dim l_str As String = WebUtility.HtmlDecode(f_str_abrirOrden())
         Assert.Contains("placeholder=""Último horómetro: 1250 | Fecha de lectura: " & Date.Today.AddDays(-7).ToString("dd/MM/yyyy"), l_str)
-        Assert.Contains("<li>Ingrese la lectura del horómetro y la fecha de inicio.</li>", f_str_guardar("txt_horometro", ""))
-        Assert.Contains("<li>El horómetro 1000 es menor que la última lectura (1250 del ", f_str_guardar("txt_horometro", "1000"))
+        m_sit.Enviar("lnk_guardar", m_sit.f_dic_guardar(8, "txt_horometro", ""))
+        Assert.Contains("<li>Ingrese la lectura del horómetro y la fecha de inicio.</li>", m_sit.f_str_error())
+        m_sit.Enviar("lnk_guardar", m_sit.f_dic_guardar(8, "txt_horometro", "1000"))
+        Assert.Contains("<li>El horómetro 1000 es menor que la última lectura (1250 del ", m_sit.f_str_error())
         Assert.Null(m_sit.Redireccion)
 
-        f_str_guardar("txt_horometro", "1300.5")
-        Assert.EndsWith("/forms/doc/doc_documento_ot.aspx?id=1", m_sit.Redireccion)
-        Assert.Equal("1", f_str_sql("select count(*) from equ_trazabilidad where id_equipo = 1 and id_tipoTrazabilidad = 7 and horometro = 1300.5 and id_reporteTecnico > 0"))
+        m_sit.s_guardar(8, "txt_horometro", "1300.5")
+        Assert.Equal("1", Sitio.f_str_sql("select count(*) from equ_trazabilidad where id_equipo = 1 and id_tipoTrazabilidad = 7 and horometro = 1300.5 and id_reporteTecnico > 0"))
         l_str = WebUtility.HtmlDecode(m_sit.Abrir(c_str_pagina & "?idot=1"))
         Assert.Contains("placeholder=""Último horómetro: 1300.5 | Fecha de lectura: " & m_str_ayer & " 08:00:00", l_str)
     End Sub

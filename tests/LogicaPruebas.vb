@@ -10,26 +10,7 @@ Public Class LogicaPruebas
 
     ' Ejecuta sql (con parámetros @nombre, valor) y devuelve last_insert_rowid().
     Private Shared Function f_int_insertar(p_str_sql As String, ParamArray p_arr_parametros() As Object) As Integer
-        Return CInt(f_dtt_consultar(p_str_sql & "; select last_insert_rowid()", p_arr_parametros).Rows(0)(0))
-    End Function
-
-    Private Shared Function f_dtt_consultar(p_str_sql As String, ParamArray p_arr_parametros() As Object) As DataTable
-        Using l_cnn As System.Data.Common.DbConnection = capadatos.samm_datos.registro.f_cnn_conexion()
-            Using l_cmd As System.Data.Common.DbCommand = l_cnn.CreateCommand()
-                l_cmd.CommandText = p_str_sql
-                For i As Integer = 0 To p_arr_parametros.Length - 2 Step 2
-                    Dim l_par As System.Data.Common.DbParameter = l_cmd.CreateParameter()
-                    l_par.ParameterName = CStr(p_arr_parametros(i))
-                    l_par.Value = p_arr_parametros(i + 1)
-                    l_cmd.Parameters.Add(l_par)
-                Next
-                Dim l_dtt As New DataTable()
-                Using l_rdr As System.Data.Common.DbDataReader = l_cmd.ExecuteReader()
-                    l_dtt.Load(l_rdr)
-                End Using
-                Return l_dtt
-            End Using
-        End Using
+        Return CInt(Sitio.f_dtt_consultar(p_str_sql & "; select last_insert_rowid()", p_arr_parametros).Rows(0)(0))
     End Function
 
     <Fact>
@@ -78,7 +59,7 @@ Public Class LogicaPruebas
 
         Assert.Equal("", samm_logica.Equipo.f_str_actualizarHorometro(l_int_equipo, 0, 150, #3/2/2024 9:00:00 AM#, 1, samm_logica.enu_tipoTraza.pruebasFuncionales, "nota", 0, 0, 0))
         Assert.Equal(150.0, New capadatos.samm_datos.equ_equipo(l_int_equipo, -1).a_dbl_horometroActual)
-        Assert.Equal(2, f_dtt_consultar("select id from equ_trazabilidad where id_equipo = @e", "@e", l_int_equipo).Rows.Count)
+        Assert.Equal(2, Sitio.f_dtt_consultar("select id from equ_trazabilidad where id_equipo = @e", "@e", l_int_equipo).Rows.Count)
         Assert.NotEqual("", samm_logica.Equipo.f_str_horometroValido("120", l_int_equipo, #3/3/2024#))
     End Sub
 
@@ -127,27 +108,27 @@ Public Class LogicaPruebas
         Assert.StartsWith(samcore.respuesta.ok.ToString() & "|", l_str_respuesta)
         Dim l_int_reporte As Integer = CInt(l_str_respuesta.Split("|"c)(1))
 
-        Assert.Equal("Trabajos", CStr(f_dtt_consultar("select trabajos from ort_reporteTecnico where id = @r", "@r", l_int_reporte).Rows(0)(0)))
-        Dim l_dtt_prog As DataTable = f_dtt_consultar("select seg_usuario_usuario, [id_documento.ot], duracion, hasta_fh from view_ort_programacion where id_reporteTecnico = @r order by seg_usuario_usuario", "@r", l_int_reporte)
+        Assert.Equal("Trabajos", CStr(Sitio.f_dtt_consultar("select trabajos from ort_reporteTecnico where id = @r", "@r", l_int_reporte).Rows(0)(0)))
+        Dim l_dtt_prog As DataTable = Sitio.f_dtt_consultar("select seg_usuario_usuario, [id_documento.ot], duracion, hasta_fh from view_ort_programacion where id_reporteTecnico = @r order by seg_usuario_usuario", "@r", l_int_reporte)
         Assert.Equal(2, l_dtt_prog.Rows.Count)
         Assert.Equal("tec_prueba_a", CStr(l_dtt_prog.Rows(0)(0)))
         Assert.Equal("tec_prueba_b", CStr(l_dtt_prog.Rows(1)(0)))
         Assert.Equal(CLng(l_arr_datos(0)), CLng(l_dtt_prog.Rows(0)(1)))
         Assert.Equal(#4/2/2024 10:30:00 AM#, CDate(l_dtt_prog.Rows(0)(3)))
         Dim l_str_item As String = "select cantidadEjecutado from doc_itemDocumento where active = 1 and id_documento = @d and id_catalogo = @c"
-        Assert.Equal(1.0, CDbl(f_dtt_consultar(l_str_item, "@d", l_arr_datos(0), "@c", l_arr_datos(1)).Rows(0)(0)))
+        Assert.Equal(1.0, CDbl(Sitio.f_dtt_consultar(l_str_item, "@d", l_arr_datos(0), "@c", l_arr_datos(1)).Rows(0)(0)))
 
         l_str_respuesta = l_obj_diario.f_str_crearReporteTecnicoServ(New ArrayList From {l_arr_datos(0)}, New ArrayList From {"GRPPRB"},
             New ArrayList From {"tec_prueba_a"}, #4/3/2024 8:00:00 AM#, 1, "Otra visita", "", "", "", False, False, "", , "", "", "", 4)
         Assert.StartsWith("ok|", l_str_respuesta)
-        Assert.Equal(4L, CLng(f_dtt_consultar("select id_canalAtencion from ort_reporteTecnico where id = @r", "@r", CInt(l_str_respuesta.Split("|"c)(1))).Rows(0)(0)))
-        Assert.Equal(2.0, CDbl(f_dtt_consultar(l_str_item, "@d", l_arr_datos(0), "@c", l_arr_datos(1)).Rows(0)(0)))
+        Assert.Equal(4L, CLng(Sitio.f_dtt_consultar("select id_canalAtencion from ort_reporteTecnico where id = @r", "@r", CInt(l_str_respuesta.Split("|"c)(1))).Rows(0)(0)))
+        Assert.Equal(2.0, CDbl(Sitio.f_dtt_consultar(l_str_item, "@d", l_arr_datos(0), "@c", l_arr_datos(1)).Rows(0)(0)))
 
-        Dim l_int_reportes As Integer = f_dtt_consultar("select id from ort_reporteTecnico").Rows.Count
+        Dim l_int_reportes As Integer = Sitio.f_dtt_consultar("select id from ort_reporteTecnico").Rows.Count
         l_str_respuesta = l_obj_diario.f_str_crearReporteTecnico(New ArrayList From {l_arr_datos(0)}, New ArrayList, New ArrayList From {"no_existe"},
             #4/4/2024 8:00:00 AM#, 1, "x", "", "", "", False, False)
         Assert.DoesNotContain("ok", l_str_respuesta)
-        Assert.Equal(l_int_reportes, f_dtt_consultar("select id from ort_reporteTecnico").Rows.Count)
+        Assert.Equal(l_int_reportes, Sitio.f_dtt_consultar("select id from ort_reporteTecnico").Rows.Count)
     End Sub
 
     <Fact>
@@ -156,7 +137,7 @@ Public Class LogicaPruebas
         Dim l_str_respuesta As String = samcore.FabricaDiarioTecnico.f_obj_obtenerDiario(1, "T1", "").f_str_crearReporteTecnico(New ArrayList From {0},
             New ArrayList, New ArrayList From {"tec_prueba_a"}, #4/5/2024 8:00:00 AM#, 3, "Visita", "", "", "", False, False)
         Dim l_int_reporte As Integer = CInt(l_str_respuesta.Split("|"c)(1))
-        Dim l_int_prog As Integer = CInt(f_dtt_consultar("select id from ort_programacion where id_reporteTecnico = @r", "@r", l_int_reporte).Rows(0)(0))
+        Dim l_int_prog As Integer = CInt(Sitio.f_dtt_consultar("select id from ort_programacion where id_reporteTecnico = @r", "@r", l_int_reporte).Rows(0)(0))
         Dim l_obj_prog As New capadatos.samm_datos.ort_programacion(l_int_prog, 1)
 
         Dim l_dtt_tiempos As New DataTable()
@@ -167,7 +148,7 @@ Public Class LogicaPruebas
         l_dtt_tiempos.Rows.Add(0, 1.5, l_arr_datos(1), #4/5/2024 9:30:00 AM#)
         l_dtt_tiempos.Rows.Add(0, 1.5, l_arr_datos(1), #4/5/2024 11:00:00 AM#)
         Assert.Equal("", samm_logica.Reporte.f_str_guardarTiempos(l_obj_prog, l_dtt_tiempos, #4/5/2024 8:00:00 AM#, 1, "T1", "", False))
-        Dim l_dtt_hijas As DataTable = f_dtt_consultar("select [id_catalogo.actividad], duracion, desde_fh from ort_programacion where id_programacion = @p order by desde_fh", "@p", l_int_prog)
+        Dim l_dtt_hijas As DataTable = Sitio.f_dtt_consultar("select [id_catalogo.actividad], duracion, desde_fh from ort_programacion where id_programacion = @p order by desde_fh", "@p", l_int_prog)
         Assert.Equal(2, l_dtt_hijas.Rows.Count)
         Assert.Equal(CLng(l_arr_datos(1)), CLng(l_dtt_hijas.Rows(0)(0)))
         Assert.Equal(#4/5/2024 9:30:00 AM#, CDate(l_dtt_hijas.Rows(1)(2)))
@@ -178,8 +159,8 @@ Public Class LogicaPruebas
         l_dtt_fallas.Columns.Add("ids_efectos")
         l_dtt_fallas.Rows.Add(11, "21,22", "")
         Assert.Equal("", samcore.FabricaFalla.obtenerFalla(1, "T1", "").f_str_guardarFallasReporteTecnico(l_dtt_fallas, l_obj_prog))
-        Dim l_dtt_guardadas As DataTable = f_dtt_consultar("select id_falla, id_falla_causa, id_falla_efecto from ort_programacion_falla where id_reporteTecnico = @r and id_programacion = @p order by id_falla_causa",
-                                                           "@r", l_int_reporte, "@p", l_int_prog)
+        Dim l_dtt_guardadas As DataTable = Sitio.f_dtt_consultar("select id_falla, id_falla_causa, id_falla_efecto from ort_programacion_falla where id_reporteTecnico = @r and id_programacion = @p order by id_falla_causa",
+                                                                 "@r", l_int_reporte, "@p", l_int_prog)
         Assert.Equal(3, l_dtt_guardadas.Rows.Count)
         Assert.Equal(0L, CLng(l_dtt_guardadas.Rows(0)("id_falla_causa")))
         Assert.Equal(22L, CLng(l_dtt_guardadas.Rows(2)("id_falla_causa")))

@@ -8,13 +8,6 @@ Public Class PaginaPruebas
         m_sit = p_sit
     End Sub
 
-    ' El bloque con ese id (tabla o lista), con el texto decodificado.
-    Private Shared Function f_str_bloque(p_str_pagina As String, p_str_etiqueta As String, p_str_id As String) As String
-        Dim l_mt As Match = Regex.Match(p_str_pagina, "<" & p_str_etiqueta & "\b[^>]*\bid=""" & p_str_id & """.*?</" & p_str_etiqueta & ">", RegexOptions.Singleline)
-        Assert.True(l_mt.Success, "no " & p_str_id & " in the page")
-        Return WebUtility.HtmlDecode(l_mt.Value)
-    End Function
-
     <Fact>
     Public Sub AbrirLaOrden()
         m_sit.NuevaSesion()
@@ -22,12 +15,12 @@ Public Class PaginaPruebas
         Assert.Equal(200, m_sit.Estado)
         Assert.Matches("<a [^>]*href='[^']*/forms/doc/doc_documento_ot\.aspx\?id=1'[^>]*>OT-1001</a>", l_str)
         Assert.Contains("Mantenimiento preventivo del compresor C-100", WebUtility.HtmlDecode(l_str))
-        Assert.Contains("Carlos Pérez", f_str_bloque(l_str, "table", "grd_tecnicos"))
-        Dim l_str_actividades As String = f_str_bloque(l_str, "table", "grd_actividadesReportes")
+        Assert.Contains("Carlos Pérez", m_sit.f_str_bloque("table", "grd_tecnicos"))
+        Dim l_str_actividades As String = m_sit.f_str_bloque("table", "grd_actividadesReportes")
         For Each l_str_actividad As String In {"Inspección general", "Cambio de aceite", "Reparación de válvula"}
             Assert.Contains(l_str_actividad, l_str_actividades)
         Next
-        Assert.Contains(">Inspección de compresor</option>", f_str_bloque(l_str, "select", "drp_chequeo"))
+        Assert.Contains(">Inspección de compresor</option>", m_sit.f_str_bloque("select", "drp_chequeo"))
         Assert.DoesNotMatch("id=""msg_Error""[^>]*>\s*<", l_str)
     End Sub
 End Class

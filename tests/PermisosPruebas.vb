@@ -9,18 +9,6 @@ Public Class PermisosPruebas
         m_sit = p_sit
     End Sub
 
-    Private Shared Function f_str_bloque(p_str_pagina As String, p_str_etiqueta As String, p_str_id As String) As String
-        Dim l_mt As Match = Regex.Match(p_str_pagina, "<" & p_str_etiqueta & "\b[^>]*\bid=""" & p_str_id & """.*?</" & p_str_etiqueta & ">", RegexOptions.Singleline)
-        Assert.True(l_mt.Success, "no " & p_str_id & " in the page")
-        Return WebUtility.HtmlDecode(l_mt.Value)
-    End Function
-
-    ' The message shown in msg_Error, "" when it is not rendered.
-    Private Shared Function f_str_error(p_str_pagina As String) As String
-        Dim l_mt As Match = Regex.Match(p_str_pagina, "<ul\b[^>]*\bid=""msg_Error""[^>]*>(.*?)</ul>", RegexOptions.Singleline)
-        Return If(l_mt.Success, WebUtility.HtmlDecode(l_mt.Groups(1).Value).Trim(), "")
-    End Function
-
     ' Save and sign: disabled link buttons render without href.
     Private Shared Sub s_botones(p_str_pagina As String, p_bol_habilitados As Boolean)
         For Each l_str_id As String In {"lnk_guardar", "lnk_firmar"}
@@ -34,9 +22,9 @@ Public Class PermisosPruebas
     Public Sub OrdenCerradaSoloLectura()
         m_sit.NuevaSesion()
         Dim l_str As String = m_sit.Abrir(c_str_pagina & "?idot=1200", "tecnico1")
-        Assert.Equal("El estado de la orden de trabajo no permite reportar.", f_str_error(l_str))
+        Assert.Equal("El estado de la orden de trabajo no permite reportar.", m_sit.f_str_error())
         s_botones(l_str, False)
-        Assert.DoesNotContain("<option", f_str_bloque(l_str, "select", "drp_chequeo"))
+        Assert.DoesNotContain("<option", m_sit.f_str_bloque("select", "drp_chequeo"))
         Assert.DoesNotMatch("id=""grd_tecnicos""((?!</table>).)*Carlos Pérez", WebUtility.HtmlDecode(l_str).Replace(vbLf, " "))
     End Sub
 
@@ -46,18 +34,18 @@ Public Class PermisosPruebas
         ' order 1 names provider 1; order 1202 names another but its equipment is serviced by provider 1
         For Each l_str_ot As String In {"1", "1202"}
             Dim l_str As String = m_sit.Abrir(c_str_pagina & "?idot=" & l_str_ot, "contratista1")
-            Assert.Equal("", f_str_error(l_str))
+            Assert.Equal("", m_sit.f_str_error())
             s_botones(l_str, True)
-            Assert.Contains(">Inspección de compresor</option>", f_str_bloque(l_str, "select", "drp_chequeo"))
+            Assert.Contains(">Inspección de compresor</option>", m_sit.f_str_bloque("select", "drp_chequeo"))
         Next
         ' order 1201: another provider on equipment serviced by it
         Dim l_str_ajena As String = m_sit.Abrir(c_str_pagina & "?idot=1201", "contratista1")
-        Assert.Equal("El proveedor no está asignado a esta orden de trabajo ni al servicio del equipo: no puede reportar.", f_str_error(l_str_ajena))
+        Assert.Equal("El proveedor no está asignado a esta orden de trabajo ni al servicio del equipo: no puede reportar.", m_sit.f_str_error())
         s_botones(l_str_ajena, False)
         ' staff may report it
         m_sit.NuevaSesion()
         Dim l_str_personal As String = m_sit.Abrir(c_str_pagina & "?idot=1201", "tecnico1")
-        Assert.Equal("", f_str_error(l_str_personal))
+        Assert.Equal("", m_sit.f_str_error())
         s_botones(l_str_personal, True)
     End Sub
 
@@ -65,7 +53,7 @@ Public Class PermisosPruebas
     Public Sub BotonArchivosSegunPermisoDelRol()
         m_sit.NuevaSesion()
         Dim l_str As String = m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
-        Dim l_str_boton As String = f_str_bloque(l_str, "a", "lnk_Archivo")
+        Dim l_str_boton As String = m_sit.f_str_bloque("a", "lnk_Archivo")
         Assert.Contains("popup_ventanaNuevo('-','' ,'' ,'' ,'&t=arc&tab=doc_documento_ot&id=1');return false;", l_str_boton)
         Assert.Contains("Archivos", l_str_boton)
         m_sit.NuevaSesion()
@@ -85,12 +73,13 @@ Public Class PermisosPruebas
         For Each l_str_div As String In {"div_tecnicos", "div_tiempos", "div_variables", "div_Estado", "div_fallas", "div_gastos", "div_sugeridos", "div_evaluacion", "div_sec_horometro"}
             Assert.DoesNotContain("id=""" & l_str_div & """", l_str)
         Next
-        Dim l_str_canales As String = f_str_bloque(l_str, "select", "drp_canalServicio")
+        Dim l_str_canales As String = m_sit.f_str_bloque("select", "drp_canalServicio")
         Assert.Equal(2, Regex.Matches(l_str_canales, "<option").Count)
         Assert.Contains("<option value=""1201"">Visita técnica</option>", l_str_canales)
         ' company '01': its active channels, not the inactive one
         m_sit.NuevaSesion()
-        l_str_canales = f_str_bloque(m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1"), "select", "drp_canalServicio")
+        m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
+        l_str_canales = m_sit.f_str_bloque("select", "drp_canalServicio")
         Assert.Equal(4, Regex.Matches(l_str_canales, "<option").Count)
         Assert.Contains(">Remoto</option>", l_str_canales)
         Assert.DoesNotContain("Fax", l_str_canales)

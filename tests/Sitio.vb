@@ -1,5 +1,6 @@
 ' Test helper: fresh databases, the site served by nginx + fastcgi-mono-server4 (./run serve) once for
-' the collection "sitio", and a client that opens pages and posts them back as a browser would.
+' the collection "sitio", a client that opens pages and posts them back as a browser would, and the
+' helpers the tests share (blocks, fields and checkboxes of the page, the report's save, SQL on both databases).
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 <CollectionDefinition("sitio")>
@@ -157,6 +158,97 @@ Public Class Sitio
         Dim l_str_cuerpo As String = String.Join("&", l_lst.Select(Function(p) WebUtility.UrlEncode(p.Key) & "=" & WebUtility.UrlEncode(p.Value)))
         Dim l_uri As Uri = If(String.IsNullOrEmpty(l_str_accion), UltimaUrl, New Uri(UltimaUrl, l_str_accion))
         Return f_str_pedir(l_uri, l_str_cuerpo)
+    End Function
+
+    ' El elemento <p_str_etiqueta id="p_str_id"> de la última página, decodificado; sin p_bol_exigir, "" si no está.
+    Public Function f_str_bloque(p_str_etiqueta As String, p_str_id As String, Optional p_bol_exigir As Boolean = True) As String
+        Dim l_mt As Match = Regex.Match(Pagina, "<" & p_str_etiqueta & "\b[^>]*\bid=""" & p_str_id & """.*?</" & p_str_etiqueta & ">", RegexOptions.Singleline)
+        Assert.True(l_mt.Success OrElse Not p_bol_exigir, "no " & p_str_id & " in the page")
+        Return WebUtility.HtmlDecode(l_mt.Value)
+    End Function
+
+    ' El grupo 1 de p_str_patron en la última página (un nombre de campo); sin p_bol_exigir, "" si no está.
+    Public Function f_str_nombre(p_str_patron As String, Optional p_bol_exigir As Boolean = True) As String
+        Dim l_mt As Match = Regex.Match(Pagina, p_str_patron, RegexOptions.Singleline)
+        Assert.True(l_mt.Success OrElse Not p_bol_exigir, "no field for " & p_str_patron)
+        Return l_mt.Groups(1).Value
+    End Function
+
+    ' La casilla (input y etiqueta) cuya etiqueta es p_str_texto en la última página.
+    Public Function f_str_casilla(p_str_texto As String) As String
+        Dim l_mt As Match = Regex.Match(Pagina, "<input[^>]*type=""checkbox""[^>]*/><label for=""[^""]*"">" & Regex.Escape(p_str_texto) & "</label>")
+        Assert.True(l_mt.Success, "no checkbox " & p_str_texto)
+        Return l_mt.Value
+    End Function
+
+    ' Marca (o desmarca) esa casilla con su postback, junto con los campos de p_dic; devuelve la página.
+    Public Function f_str_marcar(p_str_texto As String, Optional p_bol_marcar As Boolean = True, Optional p_dic As Dictionary(Of String, String) = Nothing) As String
+        Dim l_str_casilla As String = f_str_casilla(p_str_texto)
+        Dim l_str_nombre As String = Regex.Match(l_str_casilla, "name=""([^""]+)""").Groups(1).Value
+        Dim l_mt_valor As Match = Regex.Match(l_str_casilla, "value=""([^""]*)""")
+        Dim l_dic As Dictionary(Of String, String) = If(p_dic, New Dictionary(Of String, String))
+        l_dic(l_str_nombre) = If(p_bol_marcar, If(l_mt_valor.Success, l_mt_valor.Groups(1).Value, "on"), Nothing)
+        Return Enviar(l_str_nombre, l_dic)
+    End Function
+
+    ' El mensaje de msg_Error en la última página, decodificado; "" si no está.
+    Public Function f_str_error() As String
+        Return WebUtility.HtmlDecode(Regex.Match(Pagina, "<ul\b[^>]*\bid=""msg_Error""[^>]*>(.*?)</ul>", RegexOptions.Singleline).Groups(1).Value).Trim()
+    End Function
+
+    ' Los pares nombre, valor como diccionario (un valor Nothing quita el campo en Enviar).
+    Public Shared Function f_dic(ParamArray p_arr_pares() As String) As Dictionary(Of String, String)
+        Dim l_dic As New Dictionary(Of String, String)
+        For l_int As Integer = 0 To p_arr_pares.Length - 2 Step 2
+            l_dic(p_arr_pares(l_int)) = p_arr_pares(l_int + 1)
+        Next
+        Return l_dic
+    End Function
+
+    ' Lo que un reporte completo pide (fechas, trabajos, horómetro, canal, duración de la actividad, presión de la
+    ' lista de chequeo) y los pares dados; solo los campos que la última página tiene.
+    Public Function f_dic_reporte(p_str_dia As String, p_str_desde As String, p_str_hasta As String, ParamArray p_arr_pares() As String) As Dictionary(Of String, String)
+        Dim l_lst As New List(Of String) From {"txt_inicio", p_str_dia, "txt_horaInicio", p_str_desde, "txt_fin", p_str_dia, "txt_horaFin", p_str_hasta,
+            "txt_trabajos", "Se cambió el aceite", "txt_horometro", "1300", "drp_canalServicio", "1", "grd_tiempos$ctl02$txt_duracion", "1",
+            f_str_nombre("name=""(grd_chequeo[^""]*\$)hdd_idatributo""[^>]*value=""2""", False) & "txt_valor", "100"}
+        l_lst.AddRange(p_arr_pares)
+        Dim l_dic As Dictionary(Of String, String) = f_dic(l_lst.ToArray())
+        For Each l_str As String In l_dic.Keys.ToList()
+            If Not Pagina.Contains("name=""" & l_str & """") Then l_dic.Remove(l_str)
+        Next
+        Return l_dic
+    End Function
+
+    ' Lo que f_dic_reporte da para un reporte de ayer de p_int_hora a una hora más, con "Inspección general"
+    ' marcada antes (su postback) si no lo está.
+    Public Function f_dic_guardar(p_int_hora As Integer, ParamArray p_arr_pares() As String) As Dictionary(Of String, String)
+        If Not f_str_casilla("Inspección general").Contains("checked") Then f_str_marcar("Inspección general")
+        Return f_dic_reporte(Date.Today.AddDays(-1).ToString("dd/MM/yyyy"), p_int_hora.ToString("00") & ":00", (p_int_hora + 1).ToString("00") & ":00", p_arr_pares)
+    End Function
+
+    ' Guarda ese reporte, que debe quedar guardado: vuelve a la orden 1.
+    Public Sub s_guardar(p_int_hora As Integer, ParamArray p_arr_pares() As String)
+        Enviar("lnk_guardar", f_dic_guardar(p_int_hora, p_arr_pares))
+        Assert.True(Estado = 302 AndAlso Redireccion.EndsWith("/forms/doc/doc_documento_ot.aspx?id=1"), f_str_error())
+    End Sub
+
+    ' Lo que el CLI sqlite3 responde a p_str_sql sobre la base del sitio; @r es el último reporte.
+    Public Shared Function f_str_sql(p_str_sql As String) As String
+        Using l_prc As Process = Process.Start(New ProcessStartInfo("sqlite3", """" & Path.Combine(Raiz, "src", "App_Data", "samm.db") & """") With {
+                .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True, .StandardOutputEncoding = Encoding.UTF8})
+            l_prc.StandardInput.Write(p_str_sql.Replace("@r", "(select max(id) from ort_reporteTecnico)"))
+            l_prc.StandardInput.Close()
+            Dim l_str As String = l_prc.StandardOutput.ReadToEnd()
+            l_prc.WaitForExit()
+            Return l_str.Trim().Replace(vbCr, "")
+        End Using
+    End Function
+
+    ' p_str_sql (parámetros como pares @nombre, valor) sobre la base de pruebas, por la capa de datos.
+    Public Shared Function f_dtt_consultar(p_str_sql As String, ParamArray p_arr_parametros() As Object) As DataTable
+        Using l_cnn As System.Data.Common.DbConnection = registro.f_cnn_conexion()
+            Return registro.f_dtt_ejecutar(l_cnn, Nothing, p_str_sql, p_arr_parametros)
+        End Using
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

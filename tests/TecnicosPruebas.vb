@@ -8,21 +8,14 @@ Public Class TecnicosPruebas
         m_sit = p_sit
     End Sub
 
-    ' El bloque con ese id (tabla o lista) de la última página, con el texto decodificado.
-    Private Function f_str_bloque(p_str_etiqueta As String, p_str_id As String) As String
-        Dim l_mt As Match = Regex.Match(m_sit.Pagina, "<" & p_str_etiqueta & "\b[^>]*\bid=""" & p_str_id & """.*?</" & p_str_etiqueta & ">", RegexOptions.Singleline)
-        Assert.True(l_mt.Success, "no " & p_str_id & " in the page")
-        Return WebUtility.HtmlDecode(l_mt.Value)
-    End Function
-
     ' Los nombres de las filas de grd_tecnicos.
     Private Function f_str_tecnicos() As String
-        Return String.Join(",", Regex.Matches(f_str_bloque("table", "grd_tecnicos"), "<td>([^<]+)</td>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
+        Return String.Join(",", Regex.Matches(m_sit.f_str_bloque("table", "grd_tecnicos"), "<td>([^<]+)</td>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
     End Function
 
     ' Los textos de las opciones de drp_tecnicos, sin la primera.
     Private Function f_str_opciones() As String
-        Return String.Join(",", Regex.Matches(f_str_bloque("select", "drp_tecnicos"), "<option[^>]*value=""[^0""][^""]*""[^>]*>([^<]+)</option>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
+        Return String.Join(",", Regex.Matches(m_sit.f_str_bloque("select", "drp_tecnicos"), "<option[^>]*value=""[^0""][^""]*""[^>]*>([^<]+)</option>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
     End Function
 
     Private Function f_bol_grupo() As Boolean
@@ -48,10 +41,10 @@ Public Class TecnicosPruebas
         Sitio.NuevaBaseSitio()
         m_sit.NuevaSesion()
         m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
-        m_sit.Enviar("drp_tecnicos", New Dictionary(Of String, String) From {{"drp_tecnicos", "tecnico2|2"}})
+        m_sit.Enviar("drp_tecnicos", Sitio.f_dic("drp_tecnicos", "tecnico2|2"))
         Assert.Equal("Carlos Pérez,Ana Gómez", f_str_tecnicos())
         ' the order's row is "usuario|id" like the list's value, so picking it again adds nothing
-        m_sit.Enviar("drp_tecnicos", New Dictionary(Of String, String) From {{"drp_tecnicos", "tecnico1|1"}})
+        m_sit.Enviar("drp_tecnicos", Sitio.f_dic("drp_tecnicos", "tecnico1|1"))
         Assert.Equal("Carlos Pérez,Ana Gómez", f_str_tecnicos())
         m_sit.Enviar("grd_tecnicos$ctl02$lnk_eliminarTecnico")
         Assert.Equal("Ana Gómez", f_str_tecnicos())
@@ -63,7 +56,7 @@ Public Class TecnicosPruebas
         m_sit.NuevaSesion()
         m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico2")
         Assert.False(f_bol_grupo())
-        m_sit.Enviar("chb_grupo", New Dictionary(Of String, String) From {{"chb_grupo", "on"}})
+        m_sit.Enviar("chb_grupo", Sitio.f_dic("chb_grupo", "on"))
         Assert.Equal("Carlos Pérez,Ana Gómez", f_str_opciones())
         m_sit.NuevaSesion()
         m_sit.Abrir(c_str_pagina & "?idProgramacion=500", "tecnico2")
@@ -71,16 +64,16 @@ Public Class TecnicosPruebas
         m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico2")
         Assert.True(f_bol_grupo())
         Assert.Equal("Carlos Pérez,Ana Gómez", f_str_opciones())
-        m_sit.Enviar("chb_grupo", New Dictionary(Of String, String) From {{"chb_grupo", Nothing}})
+        m_sit.Enviar("chb_grupo", Sitio.f_dic("chb_grupo", Nothing))
         Assert.StartsWith("Carlos Pérez,Ana Gómez,Luis Contreras,", f_str_opciones())
         m_sit.NuevaSesion()
         m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico2")
         Assert.False(f_bol_grupo())
         ' a contractor sees only the contacts of its provider, with or without its group
         m_sit.Abrir(c_str_pagina & "?idot=1", "contratista1")
-        m_sit.Enviar("chb_grupo", New Dictionary(Of String, String) From {{"chb_grupo", "on"}})
+        m_sit.Enviar("chb_grupo", Sitio.f_dic("chb_grupo", "on"))
         Assert.Equal("Luis Contreras", f_str_opciones())
-        m_sit.Enviar("chb_grupo", New Dictionary(Of String, String) From {{"chb_grupo", Nothing}})
+        m_sit.Enviar("chb_grupo", Sitio.f_dic("chb_grupo", Nothing))
         Assert.Equal("Luis Contreras", f_str_opciones())
     End Sub
 
@@ -89,11 +82,11 @@ Public Class TecnicosPruebas
         Sitio.NuevaBaseSitio()
         m_sit.NuevaSesion()
         m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
-        m_sit.Enviar("txt_inicio", New Dictionary(Of String, String) From {{"txt_inicio", "15/01/2030"}, {"txt_fin", "01/01/2030"}})
+        m_sit.Enviar("txt_inicio", Sitio.f_dic("txt_inicio", "15/01/2030", "txt_fin", "01/01/2030"))
         Assert.Equal("Ana Gómez", f_str_tecnicos())
         Assert.Equal("15/01/2030", f_str_valor("txt_fin"))
         ' nobody scheduled that day: the order's assignee
-        m_sit.Enviar("txt_inicio", New Dictionary(Of String, String) From {{"txt_inicio", "16/01/2030"}})
+        m_sit.Enviar("txt_inicio", Sitio.f_dic("txt_inicio", "16/01/2030"))
         Assert.Equal("Carlos Pérez", f_str_tecnicos())
         Assert.Equal("16/01/2030", f_str_valor("txt_fin"))
     End Sub
@@ -104,17 +97,17 @@ Public Class TecnicosPruebas
         m_sit.NuevaSesion()
         m_sit.Abrir(c_str_pagina & "?idProgramacion=500", "tecnico1")
         Assert.Equal({"15/01/2030", "08:00", "15/01/2030", "10:00"}, {f_str_valor("txt_inicio"), f_str_valor("txt_horaInicio"), f_str_valor("txt_fin"), f_str_valor("txt_horaFin")})
-        Assert.Contains("Visita correctiva Cambiar el aceite y la válvula", f_str_bloque("textarea", "txt_trabajos"))
-        Assert.Contains(">Visita fija</label>", f_str_bloque("table", "grd_actividadesReportes"))
+        Assert.Contains("Visita correctiva Cambiar el aceite y la válvula", m_sit.f_str_bloque("textarea", "txt_trabajos"))
+        Assert.Contains(">Visita fija</label>", m_sit.f_str_bloque("table", "grd_actividadesReportes"))
         Assert.Equal("Ana Gómez", f_str_tecnicos())
         Assert.DoesNotContain("id=""div_chequeo""", m_sit.Pagina)
 
         m_sit.Abrir(c_str_pagina & "?idot=1&prog=500", "tecnico1")
         Assert.Equal("Ana Gómez", f_str_tecnicos())
-        Dim l_str_actividades As String = f_str_bloque("table", "grd_actividadesReportes")
+        Dim l_str_actividades As String = m_sit.f_str_bloque("table", "grd_actividadesReportes")
         For Each l_str_actividad As String In {"Cambio de aceite", "Reparación de válvula"}
             Assert.Matches("checked=""checked""[^>]*/><label[^>]*>" & l_str_actividad & "<", l_str_actividades)
-            Assert.Contains(">" & l_str_actividad & "</span>", f_str_bloque("table", "grd_tiempos"))
+            Assert.Contains(">" & l_str_actividad & "</span>", m_sit.f_str_bloque("table", "grd_tiempos"))
         Next
         Assert.DoesNotMatch("checked=""checked""[^>]*/><label[^>]*>Inspección general<", l_str_actividades)
     End Sub
