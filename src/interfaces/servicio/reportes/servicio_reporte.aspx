@@ -27,7 +27,7 @@
 
         <div>
             <asp:HyperLink ID="hyp_link" runat="server" ToolTip="Orden de trabajo">
-                <asp:Image ID="img_sammLogo" runat="server" AlternateText="SAMM" />
+                <asp:Image ID="img_sammLogo" runat="server" AlternateText="Logo" />
             </asp:HyperLink>
             <div id="sec_infoOT" runat="server">
                 <div id="lbl_infoOT" runat="server"></div>
