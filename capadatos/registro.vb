@@ -105,15 +105,11 @@ Namespace samm_datos
             Return l_lst
         End Function
 
-        Public Function f_strInsertar(licencia As String, eid As String, Optional transaction As DbTransaction = Nothing) As String
+        ''' <summary>Corre p_sub con la conexión de la transacción, o con una propia; "" o el texto del error.</summary>
+        Private Function f_str_enConexion(p_trn As DbTransaction, p_sub As Action(Of DbConnection)) As String
             Try
-                Using l_cnn As DbConnection = If(transaction Is Nothing, f_cnn_conexion(), Nothing)
-                    Dim l_cnx As DbConnection = If(l_cnn, transaction.Connection)
-                    Dim l_lst_columnas As List(Of String) = Nothing
-                    Dim l_lst_valores As List(Of Object) = f_lst_valores(l_cnx, transaction, eid, l_lst_columnas)
-                    Dim l_str_sql As String = "insert into [" & m_str_tabla & "] ([" & String.Join("],[", l_lst_columnas) & "]) values (" &
-                        String.Join(",", l_lst_valores.Where(Function(v, i) i Mod 2 = 0)) & "); select SCOPE_IDENTITY()"
-                    a_int_id = CInt(f_dtt_ejecutar(l_cnx, transaction, l_str_sql, l_lst_valores.ToArray()).Rows(0)(0))
+                Using l_cnn As DbConnection = If(p_trn Is Nothing, f_cnn_conexion(), Nothing)
+                    p_sub(If(l_cnn, p_trn.Connection))
                 End Using
                 Return ""
             Catch ex As Exception
@@ -121,10 +117,20 @@ Namespace samm_datos
             End Try
         End Function
 
+        Public Function f_strInsertar(licencia As String, eid As String, Optional transaction As DbTransaction = Nothing) As String
+            Return f_str_enConexion(transaction,
+                Sub(l_cnx)
+                    Dim l_lst_columnas As List(Of String) = Nothing
+                    Dim l_lst_valores As List(Of Object) = f_lst_valores(l_cnx, transaction, eid, l_lst_columnas)
+                    Dim l_str_sql As String = "insert into [" & m_str_tabla & "] ([" & String.Join("],[", l_lst_columnas) & "]) values (" &
+                        String.Join(",", l_lst_valores.Where(Function(v, i) i Mod 2 = 0)) & "); select SCOPE_IDENTITY()"
+                    a_int_id = CInt(f_dtt_ejecutar(l_cnx, transaction, l_str_sql, l_lst_valores.ToArray()).Rows(0)(0))
+                End Sub)
+        End Function
+
         Public Function f_strActualizar(Optional transaction As DbTransaction = Nothing) As String
-            Try
-                Using l_cnn As DbConnection = If(transaction Is Nothing, f_cnn_conexion(), Nothing)
-                    Dim l_cnx As DbConnection = If(l_cnn, transaction.Connection)
+            Return f_str_enConexion(transaction,
+                Sub(l_cnx)
                     Dim l_lst_columnas As List(Of String) = Nothing
                     Dim l_lst_valores As List(Of Object) = f_lst_valores(l_cnx, transaction, Nothing, l_lst_columnas)
                     Dim l_str_sql As String = "update [" & m_str_tabla & "] set " &
@@ -132,24 +138,14 @@ Namespace samm_datos
                     l_lst_valores.Add("@id")
                     l_lst_valores.Add(a_int_id)
                     f_dtt_ejecutar(l_cnx, transaction, l_str_sql, l_lst_valores.ToArray())
-                End Using
-                Return ""
-            Catch ex As Exception
-                Return ex.Message
-            End Try
+                End Sub)
         End Function
 
         Public Function f_strActivar(Optional transaction As DbTransaction = Nothing) As String
-            Try
-                Using l_cnn As DbConnection = If(transaction Is Nothing, f_cnn_conexion(), Nothing)
-                    Dim l_pro As PropertyInfo = f_pro_propiedad("active")
-                    f_dtt_ejecutar(If(l_cnn, transaction.Connection), transaction, "update [" & m_str_tabla & "] set active = @active where id = @id",
-                                   "@active", If(l_pro Is Nothing, True, l_pro.GetValue(Me)), "@id", a_int_id)
-                End Using
-                Return ""
-            Catch ex As Exception
-                Return ex.Message
-            End Try
+            Dim l_pro As PropertyInfo = f_pro_propiedad("active")
+            Return f_str_enConexion(transaction,
+                Sub(l_cnx) f_dtt_ejecutar(l_cnx, transaction, "update [" & m_str_tabla & "] set active = @active where id = @id",
+                                          "@active", If(l_pro Is Nothing, True, l_pro.GetValue(Me)), "@id", a_int_id))
         End Function
     End Class
 
