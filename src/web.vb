@@ -70,6 +70,11 @@ End Module
 ''' <summary>Base de los formularios del sitio.</summary>
 Public Class FormularioASPX
     Inherits System.Web.UI.Page
+
+    ' Sin sangría: Mono sangra lo escrito dentro de las tablas, y un área de texto devolvería esos tabuladores en su valor.
+    Protected Overrides Function CreateHtmlTextWriter(tw As IO.TextWriter) As UI.HtmlTextWriter
+        Return New UI.HtmlTextWriter(tw, "")
+    End Function
 End Class
 
 ''' <summary>Filas de una tabla como arreglo JSON de objetos columna → valor.</summary>

@@ -116,6 +116,20 @@ Public Class ChequeoPruebas
     End Sub
 
     <Fact>
+    Public Sub ElComentarioSeGuardaComoSeEscribio()
+        Sitio.NuevaBaseSitio()
+        m_sit.NuevaSesion()
+        For Each l_str() As String In {({"8", Nothing}), ({"10", "Ok"})}
+            m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
+            f_str_elegir("1")
+            m_sit.f_str_marcar("Cambio de aceite", True, If(l_str(1) Is Nothing, Nothing, Sitio.f_dic(c_str_fila & "6$txt_valor", l_str(1))))
+            m_sit.f_str_marcar("Cambio de aceite", False)
+            m_sit.s_guardar(CInt(l_str(0)))
+            Assert.Equal("'" & l_str(1) & "'", Sitio.f_str_sql("select quote(equipoAtributo) from equ_equipoAtributo where id_atributo = 6 and [id_documento.ot] = 1;"))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ListaIncompletaOSinElegirNoSeGuarda()
         Sitio.NuevaBaseSitio()
         m_sit.NuevaSesion()

@@ -37,6 +37,25 @@ Public Class GuardarPruebas
             "select cantidadEjecutado||'|'||cantAuxiliar from doc_itemDocumento where id=1100;"))
     End Sub
 
+    ' Largo del estado de vista de la última página.
+    Private Function f_int_estadoVista() As Integer
+        Return Regex.Match(m_sit.Pagina, "name=""__VIEWSTATE""[^>]*value=""([^""]*)""").Groups(1).Length
+    End Function
+
+    <Fact>
+    Public Sub MuchasIdasYVueltasYLuegoGuardar()
+        Sitio.NuevaBaseSitio()
+        m_sit.NuevaSesion()
+        m_sit.Abrir(c_str_pagina & "?idot=1", "tecnico1")
+        m_sit.f_str_marcar("Cambio de aceite")
+        Dim l_int_estado As Integer = f_int_estadoVista()
+        For l_int As Integer = 1 To 25
+            m_sit.f_str_marcar("Cambio de aceite", l_int Mod 2 = 0)
+        Next
+        Assert.InRange(f_int_estadoVista(), 1, l_int_estado * 3 \ 2)
+        m_sit.s_guardar(8)
+    End Sub
+
     <Fact>
     Public Sub GuardarSeDetieneConSuMensaje()
         Sitio.NuevaBaseSitio()

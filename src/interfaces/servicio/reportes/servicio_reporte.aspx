@@ -259,7 +259,7 @@
                     <div>
                         <asp:HiddenField ID="hd_idEquipo" runat="server" Value='<%# Eval("id") %>' />
                         <asp:Label ID="lbl_nombreEquipo" runat="server" Font-Bold="true" />
-                        <asp:GridView ID="grd_atributosVariables" runat="server" AutoGenerateColumns="false" ShowHeader="false" GridLines="None" OnRowDataBound="grd_atributosVariables_RowDataBound">
+                        <asp:GridView ID="grd_atributosVariables" runat="server" ClientIDMode="AutoID" AutoGenerateColumns="false" ShowHeader="false" GridLines="None" OnRowDataBound="grd_atributosVariables_RowDataBound">
                             <Columns>
                                 <asp:TemplateField>
                                     <ItemTemplate>
