@@ -61,7 +61,8 @@ Namespace samm_datos
         Public Property a_int_id_reporteTecnico As Integer
         Public Property a_int_id_tercero As Integer
         Public Property a_int_id_sucursal As Integer
-        Public Property a_dbl_horometro As Double
+        ' Sin valor (Nothing) en un movimiento que no lee el horómetro: se guarda nulo.
+        Public Property a_dbl_horometro As Double?
         Public Property a_str_observacion As String
         Public Property a_dat_fecha_ff As Date
         Public Sub New(usuario As Integer)

@@ -8,6 +8,8 @@ Namespace samm_datos
     Public MustInherit Class registro
         Public Property a_int_id As Integer
         Private ReadOnly m_str_tabla As String
+        ' Columnas que se cargaron nulas, con el valor que su propiedad tenía entonces: si el programa no lo cambia, se guardan nulas.
+        Private ReadOnly m_dic_nulos As New Dictionary(Of String, Object)
 
         Protected Sub New(p_str_tabla As String, p_int_usuario As Integer)
             m_str_tabla = p_str_tabla
@@ -20,8 +22,11 @@ Namespace samm_datos
                 If l_dtt.Rows.Count = 0 Then Return
                 For Each l_col As DataColumn In l_dtt.Columns
                     Dim l_pro As PropertyInfo = f_pro_propiedad(l_col.ColumnName)
-                    If l_pro IsNot Nothing AndAlso Not IsDBNull(l_dtt.Rows(0)(l_col)) Then
-                        l_pro.SetValue(Me, Convert.ChangeType(l_dtt.Rows(0)(l_col), l_pro.PropertyType))
+                    If l_pro Is Nothing Then Continue For
+                    If IsDBNull(l_dtt.Rows(0)(l_col)) Then
+                        m_dic_nulos(l_col.ColumnName) = l_pro.GetValue(Me)
+                    Else
+                        l_pro.SetValue(Me, Convert.ChangeType(l_dtt.Rows(0)(l_col), If(Nullable.GetUnderlyingType(l_pro.PropertyType), l_pro.PropertyType)))
                     End If
                 Next
             End Using
@@ -97,6 +102,7 @@ Namespace samm_datos
                 Else
                     l_obj_valor = l_pro.GetValue(Me)
                     If TypeOf l_obj_valor Is Date AndAlso CDate(l_obj_valor) = Date.MinValue Then l_obj_valor = Nothing
+                    If m_dic_nulos.ContainsKey(l_col.ColumnName) AndAlso Equals(m_dic_nulos(l_col.ColumnName), l_obj_valor) Then l_obj_valor = Nothing
                 End If
                 p_lst_columnas.Add(l_col.ColumnName)
                 l_lst.Add("@p" & p_lst_columnas.Count)

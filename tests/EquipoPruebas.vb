@@ -101,4 +101,18 @@ Public Class EquipoPruebas
         l_str = WebUtility.HtmlDecode(m_sit.Abrir(c_str_pagina & "?idot=1"))
         Assert.Contains("placeholder=""Último horómetro: 1300.5 | Fecha de lectura: " & m_str_ayer & " 08:00:00", l_str)
     End Sub
+
+    <Fact>
+    Public Sub HorometroTrasUnCambioDeEstado()
+        Sitio.NuevaBaseSitio()
+        m_sit.NuevaSesion()
+        f_str_abrirOrden()
+        m_sit.s_guardar(8, "txt_horometro", "1310", f_str_campo("rpt_componentes", "hd_idEquipo", "1", "drp_equipo_componente"), "3",
+                        f_str_campo("rpt_componentes", "hd_idEquipo", "2", "drp_equipo_componente"), "3")
+        Assert.Equal("1310.0|" & Date.Today.AddDays(-1).ToString("yyyy-MM-dd") & " 08:00:00|NULL", Sitio.f_str_sql(
+            "select horometro||'|'||fecha_ff||'|'||(select quote(horometroActual) from equ_equipo where id = 2) from equ_trazabilidad where id_reporteTecnico = @r and id_tipoTrazabilidad = 7;"))
+        f_str_abrirOrden()
+        m_sit.Enviar("lnk_guardar", m_sit.f_dic_guardar(10, "txt_horometro", "1305"))
+        Assert.Contains("<li>El horómetro 1305 es menor que la última lectura (1310 del ", m_sit.f_str_error())
+    End Sub
 End Class
