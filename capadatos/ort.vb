@@ -15,8 +15,10 @@ Namespace samm_datos
         Public Property a_int_id_reporteTecnico As Integer
         Public Property a_int_id_programacion As Integer
         Public Property a_int_id_catalogo_actividad As Integer
+        ' Una programación nueva sin comentario lo guarda vacío, como lo leen sus lectores.
         Public Sub New(usuario As Integer)
             MyBase.New(m_str_tabla, usuario)
+            a_str_comentario = ""
         End Sub
         Public Sub New(id As Integer, usuario As Integer)
             MyBase.New(m_str_tabla, id, usuario)

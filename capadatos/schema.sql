@@ -109,7 +109,7 @@ CREATE TABLE [ort_reporteTecnico] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEX
 CREATE TABLE [ort_programacion] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,
     programacion TEXT, comentario TEXT, id_tipoProgramacion INTEGER, [id_documento.ot] INTEGER, id_usuario INTEGER,
     desde_fh DATETIME, hasta_fh DATETIME, duracion REAL, id_reporteTecnico INTEGER, id_programacion INTEGER,
-    [id_catalogo.actividad] INTEGER);
+    [id_catalogo.actividad] INTEGER DEFAULT 0);
 
 -- gas_ --------------------------------------------------------------------------------------------
 CREATE TABLE [gas_gasto] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,

@@ -94,11 +94,9 @@ Partial Class interfaces_servicio_reporte
         'Inclusion de la hora para tiempo exacto
         If txt_horaInicio.Text = "" Then txt_horaInicio.Text = "00:00"
         If txt_horaFin.Text = "" Then txt_horaFin.Text = "00:00"
-        If Request.QueryString("idot") <> "" Then
-            s_cargartecnicos(True)
-        End If
 
-        ' The end date is never left before the start date, and an empty end copies the start.
+        ' The end date is never left before the start date, and an empty end copies the start,
+        ' before the technicians are loaded, so they are those of the typed day.
         ' CDate throws if either text cannot be parsed in the current culture.
         If txt_fin.Text <> "" Then
             If CDate(txt_fin.Text) < CDate(txt_inicio.Text) Then
@@ -106,6 +104,9 @@ Partial Class interfaces_servicio_reporte
             End If
         Else
             txt_fin.Text = txt_inicio.Text
+        End If
+        If Request.QueryString("idot") <> "" Then
+            s_cargartecnicos(True)
         End If
 
     End Sub

@@ -92,6 +92,23 @@ Public Class TecnicosPruebas
     End Sub
 
     <Fact>
+    Public Sub ProgramacionesSinActividadNiComentarioYPrimerInicioEscrito()
+        Sitio.NuevaBaseSitio()
+        m_sit.NuevaSesion()
+        ' the order's own visit plans no activity
+        m_sit.Abrir(c_str_pagina & "?idot=1&prog=1", "tecnico1")
+        Assert.Equal("Carlos Pérez", f_str_tecnicos())
+        ' the time of a saved report is a schedule without comment
+        m_sit.s_guardar(8)
+        m_sit.Abrir(c_str_pagina & "?idot=1&prog=" & Sitio.f_str_sql("select max(id) from ort_programacion;"))
+        Assert.Equal({Date.Today.AddDays(-1).ToString("dd/MM/yyyy"), "08:00"}, {f_str_valor("txt_inicio"), f_str_valor("txt_horaInicio")})
+        ' a new report: the first start typed lists that day's schedules
+        m_sit.Abrir(c_str_pagina & "?idot=1")
+        m_sit.Enviar("txt_inicio", Sitio.f_dic("txt_inicio", "15/01/2030"))
+        Assert.Equal("Ana Gómez", f_str_tecnicos())
+    End Sub
+
+    <Fact>
     Public Sub AbrirDesdeUnaProgramacion()
         Sitio.NuevaBaseSitio()
         m_sit.NuevaSesion()

@@ -248,5 +248,5 @@ INSERT INTO [doc_itemDocumento] (id, eid, id_documento, itemDocumento, id_itemDo
     (1100, '01', 1100, 'Cambio de aceite', 0, 2, 1, 0);
 -- an earlier report of tecnico1 on order 1100, 10/03/2025 14:00 to 16:00
 INSERT INTO [ort_reporteTecnico] (id, eid, trabajos, fecha_fh, duracion, id_usuario) VALUES (1100, '01', 'Revisión del compresor', '2025-03-10 14:00:00', 2, 1);
-INSERT INTO [ort_programacion] (id, eid, programacion, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion, id_reporteTecnico) VALUES
-    (1100, '01', 'Reporte técnico', 6, 1100, 1, '2025-03-10 14:00:00', '2025-03-10 16:00:00', 2, 1100);
+INSERT INTO [ort_programacion] (id, eid, programacion, comentario, id_tipoProgramacion, [id_documento.ot], id_usuario, desde_fh, hasta_fh, duracion, id_reporteTecnico) VALUES
+    (1100, '01', 'Reporte técnico', '', 6, 1100, 1, '2025-03-10 14:00:00', '2025-03-10 16:00:00', 2, 1100);
