@@ -537,6 +537,10 @@ Partial Class interfaces_servicio_reporte
                     cbl_actividadesTodas.DataTextField = "textoDescripcion"
                     cbl_actividadesTodas.DataValueField = "codigoInventario"
                     cbl_actividadesTodas.DataBind()
+                    ' A category header (no idCatalogo) is not an activity: like the grid's, it is disabled.
+                    For l_int_item As Integer = 0 To a_dtt_tiempos.Rows.Count - 1
+                        cbl_actividadesTodas.Items(l_int_item).Enabled = Not IsDBNull(a_dtt_tiempos.Rows(l_int_item)("idCatalogo"))
+                    Next
                     grd_actividadesReportes.Visible = False
                     txt_actividades.Visible = False
 

@@ -140,6 +140,8 @@ Partial Class interfaces_servicio_reporte
         Dim a_dtrw_actividades As DataRow()
         Dim a_dtrw_actividadesEliminar As DataRow()
         For Each item As ListItem In cbl_actividadesTodas.Items
+            ' A disabled item is a category header, not an activity: it neither adds nor removes a row.
+            If Not item.Enabled Then Continue For
             If item.Selected Then
                 If Not str_selectedItem Is Nothing AndAlso Not str_selectedAllItem.Contains(item.Value) Then str_selectedItem += item.Value & "||"
                 a_dtrw_actividades = a_dtt_actividades.Select("id='" & item.Value & "'")

@@ -81,6 +81,20 @@ Public Class ActividadesPruebas
     End Sub
 
     <Fact>
+    Public Sub MarcarEnTodoElCatalogoConservaLoElegido()
+        f_str_abrir(1)
+        s_fechas()
+        m_sit.Enviar("cbl_mostrarTodo", Sitio.f_dic("cbl_mostrarTodo", "on"))
+        m_sit.f_str_marcar("Visita fija")
+        m_sit.f_str_marcar("Cambio de aceite")
+        m_sit.Enviar("grd_tiempos$ctl02$btn_actualizarTiempo", Sitio.f_dic("grd_tiempos$ctl02$txt_duracion", "3"))
+        m_sit.f_str_marcar("Inspección general")
+        Assert.Equal({"Visita fija 08:00 11:00 3", "Cambio de aceite 11:00 12:00 1", "Inspección general 12:00 12:00 0"}, f_lst_tiempos())
+        m_sit.f_str_marcar("Cambio de aceite", False)
+        Assert.Equal({"Visita fija 08:00 11:00 3", "Inspección general 12:00 12:00 0"}, f_lst_tiempos())
+    End Sub
+
+    <Fact>
     Public Sub AgregarDesdeLaBusqueda()
         f_str_abrir(600)
         s_fechas()
