@@ -100,7 +100,7 @@ Public Class LogicaPruebas
     <Fact>
     Public Sub Reporte_creado_deja_su_fila_una_programacion_por_tecnico_y_responde_ok()
         Dim l_arr_datos As Integer() = f_arr_datosReporte()
-        Dim l_obj_diario As samcore.IDiarioTecnico = samcore.FabricaDiarioTecnico.f_obj_obtenerDiario(1, "T1", "licencia")
+        Dim l_obj_diario As samcore.IDiarioTecnico = samcore.FabricaDiarioTecnico.f_obj_obtenerDiario(1, "T1", "")
 
         Dim l_str_respuesta As String = l_obj_diario.f_str_crearReporteTecnico(New ArrayList From {l_arr_datos(0)}, New ArrayList From {"ACT-PRB-1"},
             New ArrayList From {"tec_prueba_a", "tec_prueba_b"}, #4/2/2024 8:00:00 AM#, 2.5, "Trabajos", "Rec", "Diag", "Comp", False, False,
