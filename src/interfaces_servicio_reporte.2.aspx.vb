@@ -37,7 +37,7 @@ Partial Public Class interfaces_servicio_reporte
         lbl_tiemposMsg.InnerHtml = ""
 
         'Se valida que las fechas y horas del reporte estén bien en los campos de fecha y hora
-        If (Not String.IsNullOrEmpty(txt_fin.Text + txt_horaFin.Text) AndAlso Not String.IsNullOrEmpty(txt_inicio.Text + txt_horaInicio.Text)) Then
+        If (Not String.IsNullOrEmpty(txt_fin.Text) AndAlso Not String.IsNullOrEmpty(txt_horaFin.Text) AndAlso Not String.IsNullOrEmpty(txt_inicio.Text) AndAlso Not String.IsNullOrEmpty(txt_horaInicio.Text)) Then
             'Se calcula la duración digitada en la generalidad
             t_dbl_duracionTotal = f_dbl_duracionDigitada()
         Else
@@ -297,13 +297,14 @@ Partial Public Class interfaces_servicio_reporte
                     If lbl_actividad_1.Text.Equals(fila_2("actividad")) Then
 
                         Dim text_box1 = CType(fila_1.FindControl("txt_duracion"), TextBox)
+                        Dim l_dbl_duracion As Double
 
                         ' Rounding to 3 decimals keeps small floating-point differences from
-                        ' display round-trips from counting as an edit. Double.Parse throws on
-                        ' non-numeric text.
-                        If Math.Round(fila_2("duracion"), 3) <> Math.Round(Double.Parse(text_box1.Text), 3) Then
+                        ' display round-trips from counting as an edit. Empty or non-numeric text
+                        ' is no edit: the row keeps its stored duration.
+                        If Double.TryParse(text_box1.Text, l_dbl_duracion) AndAlso Math.Round(fila_2("duracion"), 3) <> Math.Round(l_dbl_duracion, 3) Then
 
-                            If Double.Parse(text_box1.Text) < 0 Then
+                            If l_dbl_duracion < 0 Then
                                 lbl_tiemposMsg.InnerHtml = web.f_str_textoDesdeArchivoRecurso("res_mensajes", "tiempoMensaje")
                                 lbl_tiemposMsg.Visible = True
                                 ' The grid is rebound from the table, which drops the rejected

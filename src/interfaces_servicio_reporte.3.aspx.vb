@@ -37,7 +37,7 @@ Partial Public Class interfaces_servicio_reporte
         Dim l_str_error As String = ""
         If div_tiempos.Visible Then
             ' When the time section is hidden, no check is made and an empty string is returned.
-            If txt_fin.Text + " " + txt_horaFin.Text = "" AndAlso txt_inicio.Text + " " + txt_horaInicio.Text = "" Then
+            If (txt_fin.Text + " " + txt_horaFin.Text).Trim = "" AndAlso (txt_inicio.Text + " " + txt_horaInicio.Text).Trim = "" Then
                 l_str_error = "Error"
                 Return l_str_error
             End If

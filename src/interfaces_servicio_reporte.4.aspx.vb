@@ -75,8 +75,12 @@ Partial Public Class interfaces_servicio_reporte
             msg = f_str_guardarSecciones(idReporte, equipos.Item(0))
         End If
 
-        ' The page returns to the calendar only when idProgramacion is above 0.
-        If CType(Me.Request.QueryString.Item("idProgramacion"), Double) > 0 Then
+        ' A creation or section error is shown and the page stays; otherwise it returns to the
+        ' calendar when idProgramacion is above 0.
+        If msg <> "" Then
+            msg_Error.Visible = True
+            msg_Error.InnerHtml = msg
+        ElseIf CType(Me.Request.QueryString.Item("idProgramacion"), Double) > 0 Then
             Response.Redirect(web.f_str_sitioWeb & "/forms/ort/calendario.aspx")
         End If
 
@@ -138,6 +142,9 @@ Partial Public Class interfaces_servicio_reporte
         End If
         Dim idDocumentoRelacionado As Integer
         idDocumentoRelacionado = Me.Request.QueryString.Item("idot")
+        If a_str_valoresIngre = "" Then
+            a_str_valoresIngre = "0"
+        End If
         a_dtt_valoresAnte = capadatos.samm_datos.doc_itemDocumento.f_dttdoc_itemDocumentos("active = 1 and id_documento = " & idDocumentoRelacionado & " and id_catalogo in (" & f_str_listaIds(a_str_valoresIngre) & ") ", , , web.f_str_empresaActual)
 
         Dim objDiario As samcore.IDiarioTecnico
@@ -163,9 +170,13 @@ Partial Public Class interfaces_servicio_reporte
         ' nothing after it runs.
         s_colocarTiempoCantidadAuxiliar()
 
-        ' The mob value sends the user to the mobile order page. Any other value, or none, goes to
-        ' the desktop order document.
-        If Me.Request.QueryString.Item("type") = "mob" Then
+        ' A creation or section error is shown and the page stays. Otherwise the mob value sends
+        ' the user to the mobile order page, and any other value, or none, goes to the desktop
+        ' order document.
+        If msg <> "" Then
+            msg_Error.Visible = True
+            msg_Error.InnerHtml = msg
+        ElseIf Me.Request.QueryString.Item("type") = "mob" Then
             Response.Redirect(web.f_str_sitioWeb & "/mob/srv/OT.aspx?id=" & Me.Request.QueryString.Item("idot"))
         Else
             Response.Redirect(web.f_str_sitioWeb & "/forms/doc/doc_documento_ot.aspx?id=" & Me.Request.QueryString.Item("idot"))
@@ -203,7 +214,7 @@ Partial Public Class interfaces_servicio_reporte
     Private Function f_dbl_duracionactividadesDigitada(ByVal h_inicioActividad As String, h_finActividad As String) As Double
 
         Dim duracion As Double
-        If h_inicioActividad <> "" Or h_inicioActividad <> "" Then
+        If h_inicioActividad <> "" And h_finActividad <> "" Then
             Dim fhInicio As DateTime
             fhInicio = CDate(h_inicioActividad)
             Dim fhFin As DateTime
@@ -231,7 +242,7 @@ Partial Public Class interfaces_servicio_reporte
     Private Function f_dbl_duracionDigitada() As Double
 
         Dim duracion As Double
-        If (CStr(txt_fin.Text) <> "" Or CStr(txt_inicio.Text) <> "") Then
+        If (CStr(txt_fin.Text) <> "" And CStr(txt_inicio.Text) <> "") Then
             Dim fhInicio As DateTime
             fhInicio = CDate(txt_inicio.Text & " " & txt_horaInicio.Text)
             Dim fhFin As DateTime
@@ -329,6 +340,9 @@ Partial Public Class interfaces_servicio_reporte
 
             Dim idDocumentoRelacionado As Integer
             idDocumentoRelacionado = Me.Request.QueryString.Item("idot")
+            If a_str_valoresIngre = "" Then
+                a_str_valoresIngre = "0"
+            End If
             a_dtt_valoresAnte = capadatos.samm_datos.doc_itemDocumento.f_dttdoc_itemDocumentos("active = 1 and id_documento = " & idDocumentoRelacionado & " and id_catalogo in (" & f_str_listaIds(a_str_valoresIngre) & ") ", , , web.f_str_empresaActual)
 
             'Crea el reporte

@@ -47,7 +47,7 @@ Partial Class interfaces_servicio_reporte
             Me.txt_fin.Text = Format(l_drw_programacion("hasta_fh"), "dd/MM/yyyy")
             Me.txt_horaFin.Text = Format(l_drw_programacion("hasta_fh"), "HH:mm")
 
-            Me.txt_trabajos.Text = CStr(l_drw_programacion("comentario"))
+            Me.txt_trabajos.Text = l_drw_programacion("comentario").ToString
 
             If a_dtt_tecnicos Is Nothing Then
                 a_dtt_tecnicos = New DataTable
@@ -151,7 +151,7 @@ Partial Class interfaces_servicio_reporte
 
             If l_dtt_Ot.Rows.Count > 0 Then
                 lbl_infoOT.InnerHtml = "<div><a style='text-decoration:none;' href='" + f_str_sitioWeb() + "/forms/doc/doc_documento_ot.aspx?id=" + CStr(l_int_idOt) + "' target='_blank'>" & l_dtt_Ot.Rows(0)("prefijo") & "-" & l_dtt_Ot.Rows(0)("documento_numero") & "</a></div>"
-                txt_descripcionOT.InnerHtml = "<p style='text-align:justify; margin-left:5px;'>" & l_dtt_Ot.Rows(0)("documento") & "</p>"
+                txt_descripcionOT.InnerHtml = "<p style='text-align:justify; margin-left:5px;'>" & Server.HtmlEncode(l_dtt_Ot.Rows(0)("documento").ToString) & "</p>"
                 hyp_link.NavigateUrl = f_str_sitioWeb() + "/forms/doc/doc_documento_ot.aspx?id=" + CStr(l_int_idOt)
                 lnk_guardar.Enabled = True
                 lnk_firmar.Enabled = True
@@ -348,7 +348,7 @@ Partial Class interfaces_servicio_reporte
 
         l_str_sql += l_obj_gasto.f_strInsertar(f_str_licencia(True), f_str_empresaActual("gas_gasto"), Nothing)
         l_obj_reporte.a_int_id_gasto = l_obj_gasto.a_int_id
-        l_obj_reporte.f_strActualizar(Nothing)
+        l_str_sql += l_obj_reporte.f_strActualizar(Nothing)
         l_str_sql += f_str_guardarDetalleGasto(l_obj_gasto.a_int_id, p_int_ot)
 
         Return l_str_sql

@@ -126,6 +126,7 @@ Partial Class interfaces_servicio_reporte
                 a_dtt_actividades.Columns.Add("id")
                 a_dtt_actividades.Columns.Add("duracion", GetType(Double))
                 a_dtt_actividades.Columns.Add("inicio", GetType(DateTime))
+                a_dtt_actividades.Columns.Add("tiempo", GetType(Double))
             End If
 
             'si no está un registro para agregar

@@ -31,11 +31,10 @@ Partial Public Class interfaces_servicio_reporte
         ' False reloads them for the selected catalog type.
         If p_bol_estado = False Then
             If drp_tipoCatalogo.SelectedIndex > 0 Then
-                ' The list position, not SelectedValue, is matched against id_tipoCatalogo, so the
-                ' dropdown order must line up with those ids; index 0 is the prompt. Quotes are
-                ' stripped from catalog names before they reach the script built by
+                ' The selected type's id is matched against id_tipoCatalogo; index 0 is the prompt.
+                ' Quotes are stripped from catalog names before they reach the script built by
                 ' s_ejecutaScriptControl.
-                Dim l_dtt_catalogos As DataTable = samm_datos.cat_catalogo.f_dttcat_catalogos("id_subtipoCatalogo in (select id from cat_subtipoCatalogo where id_tipoCatalogo = " & drp_tipoCatalogo.SelectedIndex & " and active = 1)", "", "id,replace(replace([catalogo],'""',''),'''','') as catalogo", web.f_str_empresaActual)
+                Dim l_dtt_catalogos As DataTable = samm_datos.cat_catalogo.f_dttcat_catalogos("id_subtipoCatalogo in (select id from cat_subtipoCatalogo where id_tipoCatalogo = " & CInt(drp_tipoCatalogo.SelectedValue) & " and active = 1)", "", "id,replace(replace([catalogo],'""',''),'''','') as catalogo", web.f_str_empresaActual)
                 If l_dtt_catalogos.Rows.Count > 0 Then
                     ' Up to a_int_cantidadReg rows are shown as a checkbox list. Above that, the
                     ' list is hidden and the catalogs feed the text box suggestions instead.
@@ -181,6 +180,7 @@ Partial Public Class interfaces_servicio_reporte
                             a_dtt_actividades.Columns.Add("id")
                             a_dtt_actividades.Columns.Add("duracion", GetType(System.Double))
                             a_dtt_actividades.Columns.Add("inicio", GetType(System.DateTime))
+                            a_dtt_actividades.Columns.Add("tiempo", GetType(Double))
 
                         End If
                         Dim l_int_contador As Integer = 0

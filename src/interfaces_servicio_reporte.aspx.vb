@@ -49,7 +49,7 @@ Partial Class interfaces_servicio_reporte
             End If
 
 
-            Dim a_dtt_programacion As DataTable = Nothing
+            Dim a_dtt_programacion As DataTable = New DataTable
 
             ' idot takes precedence over idProgramacion. With idot, only type 3 schedules of that
             ' work order are listed.

@@ -368,7 +368,7 @@ Partial Public Class interfaces_servicio_reporte
                     l_txt_valorVariables = Fila.FindControl("txt_valorVariables")
                     l_hdd = Fila.FindControl("hdd_id")
                     If l_txt_valorVariables.Text <> "" Then
-                        l_obj_equipAtributo = New equ_equipoAtributo(l_int_id_equipo, web.f_int_usuarioActual())
+                        l_obj_equipAtributo = New equ_equipoAtributo(0, web.f_int_usuarioActual())
                         l_obj_equipAtributo.a_dat_fecha_ff = CDate(txt_inicio.Text & " " & txt_horaInicio.Text)
                         l_obj_equipAtributo.a_int_id_atributo = CInt(l_hdd.Value)
                         l_obj_equipAtributo.a_int_id_equipo = l_ort_documento.a_int_id_equipo
@@ -377,10 +377,12 @@ Partial Public Class interfaces_servicio_reporte
 
                         l_obj_equipAtributo.a_str_equipoAtributo = Miscelanea.f_dbl_stringADouble(l_txt_valorVariables.Text.Replace(",", "."))
 
-                        If l_obj_equipAtributo.a_int_id = 0 Then
+                        ' The reading is stored once, for the equipment of the repeater item: the order's
+                        ' equipment here, a component below.
+                        If l_int_id_equipo = l_ort_documento.a_int_id_equipo Then
                             l_str_resultado = l_str_resultado & l_obj_equipAtributo.f_strInsertar(web.f_str_licencia(True), web.f_str_empresaActual("equ_equipo"), Nothing)
                         End If
-                        If l_int_z > 0 Then
+                        If l_int_id_equipo <> l_ort_documento.a_int_id_equipo Then
                             l_obj_equipAtributo = New equ_equipoAtributo(0, web.f_int_usuarioActual())
                             l_obj_equipAtributo.a_dat_fecha_ff = CDate(txt_inicio.Text & " " & txt_horaInicio.Text)
                             l_obj_equipAtributo.a_int_id_atributo = CInt(l_hdd.Value)
@@ -388,7 +390,7 @@ Partial Public Class interfaces_servicio_reporte
                             l_obj_equipAtributo.a_str_equipoAtributo = Miscelanea.f_dbl_stringADouble(l_txt_valorVariables.Text.Replace(",", "."))
                             l_obj_equipAtributo.a_int_id_documento_ot = p_int_ot
                             l_obj_equipAtributo.a_int_id_reporteTecnico = p_int_reporte
-                            l_obj_equipAtributo.f_strInsertar(web.f_str_licencia(True), web.f_str_empresaActual("equ_equipo"), Nothing)
+                            l_str_resultado = l_str_resultado & l_obj_equipAtributo.f_strInsertar(web.f_str_licencia(True), web.f_str_empresaActual("equ_equipo"), Nothing)
                         End If
                     End If
                 Next

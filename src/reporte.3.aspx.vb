@@ -128,9 +128,9 @@ Partial Public Class interfaces_servicio_reporte
             ' CommandArgument. If no catalog row has that code, indexing the empty Select result
             ' throws.
             dtt_tiempos.Rows(dtt_tiempos.Rows.Count - 1).Item("id_catalogoActividad") = dtt_catalogoActividades.Select("codigoinventario='" & img_eliminar.CommandArgument & "'")(0).Item("id")
-            ' Duration is parsed as a number of hours with the current culture, and non-numeric
-            ' text throws.
-            dtt_tiempos.Rows(dtt_tiempos.Rows.Count - 1).Item("cantidad") = CDbl(txt_duracion.Text)
+            ' Duration is parsed as a number of hours with the current culture; empty or
+            ' non-numeric text counts as 0.
+            dtt_tiempos.Rows(dtt_tiempos.Rows.Count - 1).Item("cantidad") = If(IsNumeric(txt_duracion.Text), CDbl(txt_duracion.Text), 0)
 
             'Se inicializan en cero
             dtt_tiempos.Rows(dtt_tiempos.Rows.Count - 1).Item("id") = 0
@@ -437,7 +437,7 @@ Partial Public Class interfaces_servicio_reporte
         ' When the flag is set and the chosen checklist already holds values or options, the
         ' selection goes back to the placeholder and the grid keeps its previous data.
         If a_bol_mostrarLista Then
-            If dtt_variables.Select("valor <> '' or id_opcionatributo > 0").Length > 0 Then
+            If dtt_variables IsNot Nothing AndAlso dtt_variables.Select("valor <> '' or id_opcionatributo > 0").Length > 0 Then
 
                 drp_chequeo.SelectedIndex = 0
             Else

@@ -136,6 +136,7 @@ Partial Class interfaces_servicio_reporte
             a_dtt_actividades.Columns.Add("idactividad")
             a_dtt_actividades.Columns.Add("duracion", GetType(Double))
             a_dtt_actividades.Columns.Add("inicio", GetType(DateTime))
+            a_dtt_actividades.Columns.Add("tiempo", GetType(Double))
         End If
         Dim a_dtrw_actividades As DataRow()
         Dim a_dtrw_actividadesEliminar As DataRow()
@@ -475,7 +476,7 @@ Partial Class interfaces_servicio_reporte
         If drp_tipoCatalogo.SelectedIndex > 0 Then
             ' Double and single quotes are stripped from catalogo because the serialized table is
             ' placed inside a single-quoted script argument.
-            Dim dtt_catalogos As DataTable = cat_catalogo.f_dttcat_catalogos("id_subtipoCatalogo in (select id from cat_subtipoCatalogo where id_tipoCatalogo = " & drp_tipoCatalogo.SelectedIndex & " and active = 1)", "", "id,replace(replace([catalogo],'""',''),'''','') +  ' - ' + codigoInventario as catalogo", f_str_empresaActual)
+            Dim dtt_catalogos As DataTable = cat_catalogo.f_dttcat_catalogos("id_subtipoCatalogo in (select id from cat_subtipoCatalogo where id_tipoCatalogo = " & CInt(drp_tipoCatalogo.SelectedValue) & " and active = 1)", "", "id,replace(replace([catalogo],'""',''),'''','') +  ' - ' + codigoInventario as catalogo", f_str_empresaActual)
             dtt_catalogos.TableName = "cat_catalogo"
             s_ejecutaScriptControl("txt_listaCatalogos", dtt_catalogos, "cat_catalogo", "hCatalogo", "id", "catalogo")
         End If

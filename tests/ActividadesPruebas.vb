@@ -92,6 +92,14 @@ Public Class ActividadesPruebas
         Assert.Equal({"Visita fija 08:00 11:00 3", "Cambio de aceite 11:00 12:00 1", "Inspección general 12:00 12:00 0"}, f_lst_tiempos())
         m_sit.f_str_marcar("Cambio de aceite", False)
         Assert.Equal({"Visita fija 08:00 11:00 3", "Inspección general 12:00 12:00 0"}, f_lst_tiempos())
+        ' chosen first in the whole catalog, then in the grid with its quantity
+        f_str_abrir(1100)
+        s_fechas()
+        m_sit.Enviar("cbl_mostrarTodo", Sitio.f_dic("cbl_mostrarTodo", "on"))
+        m_sit.f_str_marcar("Visita fija")
+        m_sit.Enviar("cbl_mostrarTodo", Sitio.f_dic("cbl_mostrarTodo", Nothing))
+        m_sit.f_str_marcar("Cambio de aceite", True, Sitio.f_dic("grd_actividadesReportes$ctl02$txt_tiempo", "1.5"))
+        Assert.Equal({"Visita fija", "Cambio de aceite"}, f_lst_nombres())
     End Sub
 
     <Fact>
@@ -123,6 +131,11 @@ Public Class ActividadesPruebas
         m_sit.Enviar("imb_actualizar", Sitio.f_dic("grd_tiempos$ctl02$txt_duracion", "-1"))
         Assert.Equal("La duración de una actividad no puede ser negativa.", f_str_mensaje())
         Assert.Equal({"Inspección general 08:00 11:00 3", "Cambio de aceite 11:00 12:00 1"}, f_lst_tiempos())
+        ' an emptied duration is no edit; without a start time nothing is computed
+        m_sit.Enviar("imb_actualizar", Sitio.f_dic("grd_tiempos$ctl02$txt_duracion", ""))
+        Assert.Equal({"Inspección general 08:00 11:00 3", "Cambio de aceite 11:00 12:00 1"}, f_lst_tiempos())
+        m_sit.Enviar("imb_actualizar", Sitio.f_dic("txt_horaInicio", ""))
+        Assert.Equal("No se pudo calcular la duración: ingrese la fecha y hora de inicio y de fin.", f_str_mensaje())
     End Sub
 
     <Fact>

@@ -82,5 +82,11 @@ Public Class EncuestaSugeridosPruebas
         Assert.Equal(1, Regex.Matches(m_sit.f_str_bloque("table", "grd_catalogosSug"), "REQUISICION</td><td>Llave 6 - HER-1005<").Count)
         m_sit.s_guardar(8, "grd_catalogosSug$ctl03$txt_cantidad", "4")
         Assert.Equal("2|31|1.0" & vbLf & "3|1005|4.0", Sitio.f_str_sql("select p.id_tipoDocumento, p.id_catalogo, p.cantidad from doc_pendienteDocumento p join ort_reporteTecnico r on r.id = p.id_reporteTecnico where p.id_documento = 1 order by p.id"))
+        ' a type listed at another position than its id
+        Sitio.f_str_sql("update cat_tipoCatalogo set active = 0 where id = 1;")
+        m_sit.Abrir(c_str_pagina)
+        m_sit.Enviar("drp_tipoCatalogo", Sitio.f_dic("drp_tipoCatalogo", "2"))
+        Assert.Contains(": 51<", m_sit.f_str_bloque("span", "lbl_cantidadCatalogo"))
+        Assert.Matches("autocompletarControl\('txt_listaCatalogos','\[\{""id"":1000,", m_sit.Pagina)
     End Sub
 End Class

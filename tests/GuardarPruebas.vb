@@ -21,17 +21,20 @@ Public Class GuardarPruebas
         m_sit.NuevaSesion()
         s_abrir("?idot=1100", "08:00", "09:00", "grd_actividadesReportes$ctl02$txt_tiempo", "1.5")
         m_sit.Enviar("drp_tecnicos", m_sit.f_dic_reporte(m_str_ayer, "08:00", "09:00", "drp_tecnicos", "tecnico2|2"))
+        ' the stored value numbered like the equipment belongs to a checklist
+        Sitio.f_str_sql("update equ_equipoAtributo set id_pruebaCheckList = 1 where id = 1;")
         m_sit.Enviar("lnk_guardar", m_sit.f_dic_reporte(m_str_ayer, "08:00", "09:00", "chb_recordarCompromiso", "on", "txt_compromisos", "Volver el lunes",
             "chb_recordarRecomendaciones", "on", "txt_recomendaciones", "Cambiar filtros", m_sit.f_str_nombre("name=""([^""]+)""[^>]*/><label for=""[^""]+"">Sobrecalentamiento</label>"), "on",
             m_sit.f_str_nombre("name=""(rpt_variables[^""]*\$)hdd_id""[^>]*value=""9""") & "txt_valorVariables", "70"))
         Assert.EndsWith("/forms/doc/doc_documento_ot.aspx?id=1100", m_sit.Redireccion)
         ' reporte, programación por técnico, tiempos, chequeo, variable, falla, horómetro, recordatorios, cantidad auxiliar
-        Assert.Equal("Se cambió el aceite|Volver el lunes|1" & vbLf & "1,2" & vbLf & "2:1.0" & vbLf & "2:100,9:70" & vbLf & "1|1300.0" & vbLf &
+        Assert.Equal("Se cambió el aceite|Volver el lunes|1" & vbLf & "1,2" & vbLf & "2:1.0" & vbLf & "2:100,9:70" & vbLf & "0" & vbLf & "1|1300.0" & vbLf &
                      "Compromisos:Volver el lunes,Recomendaciones:Cambiar filtros" & vbLf & "1.0|1.5", Sitio.f_str_sql(
             "select trabajos||'|'||compromisos||'|'||id_canalAtencion from ort_reporteTecnico where id=@r;" &
             "select group_concat(id_usuario) from ort_programacion where id_reporteTecnico=@r;" &
             "select group_concat([id_catalogo.actividad]||':'||duracion) from ort_programacion where id_programacion in (select id from ort_programacion where id_reporteTecnico=@r);" &
             "select group_concat(id_atributo||':'||equipoAtributo) from equ_equipoAtributo where id_atributo in (2,9) and id_reporteTecnico=@r;" &
+            "select ifnull(id_pruebaCheckList, 0) from equ_equipoAtributo where id_atributo = 9 and id_reporteTecnico=@r;" &
             "select (select group_concat(id_falla) from ort_programacion_falla where id_reporteTecnico=@r)||'|'||horometro from equ_trazabilidad where id_reporteTecnico=@r;" &
             "select group_concat(documentoComentario||':'||comentario) from doc_documentoComentario where id_documento=1100;" &
             "select cantidadEjecutado||'|'||cantAuxiliar from doc_itemDocumento where id=1100;"))
@@ -70,6 +73,7 @@ Public Class GuardarPruebas
                                        ({m_str_ayer, "08:00", "07:00", "La fecha de fin no puede ser anterior a la fecha de inicio."}),
                                        ({m_str_ayer, "08:00", "09:00", "drp_canalServicio", "0", "Seleccione el canal de servicio."}),
                                        ({m_str_ayer, "08:00", "09:00", "grd_tiempos$ctl02$txt_duracion", "0.5", "no suman el tiempo total. Diferencia: 0.5 hrs."}),
+                                       ({m_str_ayer, "08:00", "09:00", "grd_tiempos$ctl02$txt_duracion", "", "no suman el tiempo total. Diferencia: 1 hrs."}),
                                        ({"10/03/2025", "15:00", "16:00", "El técnico ya tiene una programación que se cruza"})}
             m_sit.Enviar("lnk_guardar", m_sit.f_dic_reporte(l_str(0), l_str(1), l_str(2), l_str.Skip(3).Take(l_str.Length - 4).ToArray()))
             Assert.Contains(l_str(l_str.Length - 1), m_sit.f_str_error())
@@ -95,6 +99,14 @@ Public Class GuardarPruebas
         m_sit.Enviar("lnk_guardar", m_sit.f_dic_reporte(m_str_ayer, "08:00", "09:00"))
         Assert.EndsWith("/forms/ort/calendario.aspx", m_sit.Redireccion)
         Assert.Equal("1", Sitio.f_str_sql("select count(*) from ort_programacion where [id_documento.ot]=0 and id_reporteTecnico=@r;"))
+        ' a technician withdrawn meanwhile: no report, and the page says why
+        s_abrir("?idProgramacion=1", "10:00", "11:00")
+        m_sit.Enviar("drp_tecnicos", m_sit.f_dic_reporte(m_str_ayer, "10:00", "11:00", "drp_tecnicos", "tecnico2|2"))
+        Sitio.f_str_sql("update seg_usuario set active = 0 where id = 2;")
+        m_sit.Enviar("lnk_guardar", m_sit.f_dic_reporte(m_str_ayer, "10:00", "11:00"))
+        Sitio.f_str_sql("update seg_usuario set active = 1 where id = 2;")
+        Assert.Null(m_sit.Redireccion)
+        Assert.Contains("No existe el técnico ""tecnico2"".", m_sit.f_str_error())
         m_sit.Abrir(c_str_pagina, "tecnico1")
         For Each l_str_boton As String In {"lnk_guardar", "lnk_firmar"}
             m_sit.Enviar(l_str_boton)

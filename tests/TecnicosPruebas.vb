@@ -34,6 +34,8 @@ Public Class TecnicosPruebas
         Assert.Equal("Carlos Pérez", f_str_tecnicos())
         m_sit.Abrir(c_str_pagina & "?idot=500", "tecnico2")
         Assert.Equal("Ana Gómez", f_str_tecnicos())
+        m_sit.Abrir(c_str_pagina & "?idot=0")
+        Assert.Equal("Ana Gómez", f_str_tecnicos())
     End Sub
 
     <Fact>
@@ -95,7 +97,8 @@ Public Class TecnicosPruebas
     Public Sub ProgramacionesSinActividadNiComentarioYPrimerInicioEscrito()
         Sitio.NuevaBaseSitio()
         m_sit.NuevaSesion()
-        ' the order's own visit plans no activity
+        ' the order's own visit plans no activity, and its comment is NULL
+        Sitio.f_str_sql("update ort_programacion set comentario = NULL where id = 1;")
         m_sit.Abrir(c_str_pagina & "?idot=1&prog=1", "tecnico1")
         Assert.Equal("Carlos Pérez", f_str_tecnicos())
         ' the time of a saved report is a schedule without comment

@@ -19,7 +19,7 @@ INSERT INTO [doc_tipoDocumento] (id, eid, tipoDocumento) VALUES
     (1, '01', 'Orden de trabajo'), (2, '01', 'Cotización'), (3, '01', 'Requisición'), (4, '01', 'Orden de compra');
 INSERT INTO [doc_subtipoDocumento] (id, eid, subtipoDocumento, id_tipoDocumento, cantidadAuxiliar) VALUES (1, '01', 'Mantenimiento preventivo', 1, 0);
 
--- catalogs: types (drp_tipoCatalogo matches the list position with the id), subtypes, items
+-- catalogs: types, subtypes, items
 INSERT INTO [cat_tipoCatalogo] (id, eid, tipoCatalogo) VALUES
     (1, '01', 'Repuestos'), (2, '01', 'Herramientas'), (3, '01', 'Actividades'), (4, '01', 'Equipos'), (5, '01', 'Servicios'), (6, '01', 'Gastos');
 INSERT INTO [cat_subtipoCatalogo] (id, eid, subtipoCatalogo, id_tipoCatalogo) VALUES
