@@ -469,7 +469,7 @@ Partial Class interfaces_servicio_reporte
                         m_txt_tiempo = gvr16.FindControl("txt_tiempo")
                         ' Time boxes accept only numeric keys, using the current culture's decimal
                         ' separator.
-                        m_txt_tiempo.Attributes("onkeypress") = "javascript:return pulsaNumero(event,this.id,false,false,'" & CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator & "');"
+                        m_txt_tiempo.Attributes("onkeypress") = "javascript:return pulsaNumero(event,this.id,false,false,'" & CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & "');"
                     Next
 
                     grd_actividadesReportes.Visible = True

@@ -230,7 +230,7 @@ Partial Public Class interfaces_servicio_reporte
             If Not CBool(CType(e.Row.DataItem, DataRowView).Row("esseccion")) Then
                 txt_valor.Attributes("data-content") = f_str_HTMLDetalleAtributo(CType(e.Row.DataItem, DataRowView).Row)
 
-                txt_valor.Attributes("data-placement=") = "right"
+                txt_valor.Attributes("data-placement") = "right"
                 ' The client validator receives the maximum first and the minimum second.
                 txt_valor.Attributes("onchange") = "javascript:validarIntervaloAtributo('" & txt_valor.ClientID & "','" & CDbl(CType(e.Row.DataItem, DataRowView).Row("valormaximo")) & "','" & CDbl(CType(e.Row.DataItem, DataRowView).Row("valorminimo")) & "');"
             Else
@@ -264,7 +264,7 @@ Partial Public Class interfaces_servicio_reporte
             ' is hidden.
             If hdd_id.Value <> "" Then
                 txt_valorVariables.Attributes("data-content") = hdd_detalle.Value
-                txt_valorVariables.Attributes("data-placement=") = "right"
+                txt_valorVariables.Attributes("data-placement") = "right"
                 ' The limits in the hidden fields must be numeric, or CDbl throws while the rows
                 ' are wired.
                 txt_valorVariables.Attributes("onchange") = "javascript:validarIntervaloAtributo('" & txt_valorVariables.ClientID & "','" & CDbl(hdd_maximo.Value) & "','" & CDbl(hdd_minimo.Value) & "');"
@@ -288,7 +288,7 @@ Partial Public Class interfaces_servicio_reporte
             If Not CBool(CType(e.Row.DataItem, DataRowView).Row("esseccion")) Then
                 txt_valorVariables.Attributes("data-content") = f_str_HTMLDetalleAtributo(CType(e.Row.DataItem, DataRowView).Row)
 
-                txt_valorVariables.Attributes("data-placement=") = "right"
+                txt_valorVariables.Attributes("data-placement") = "right"
                 txt_valorVariables.Attributes("onchange") = "javascript:validarIntervaloAtributo('" & txt_valorVariables.ClientID & "','" & CDbl(CType(e.Row.DataItem, DataRowView).Row("valormaximo")) & "','" & CDbl(CType(e.Row.DataItem, DataRowView).Row("valorminimo")) & "');"
                 lbl_atributosVariables.Attributes("class") = ""
             Else

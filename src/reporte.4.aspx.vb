@@ -144,7 +144,7 @@ Partial Class interfaces_servicio_reporte
             ' A disabled item is a category header, not an activity: it neither adds nor removes a row.
             If Not item.Enabled Then Continue For
             If item.Selected Then
-                If Not str_selectedItem Is Nothing AndAlso Not str_selectedAllItem.Contains(item.Value) Then str_selectedItem += item.Value & "||"
+                If Not str_selectedItem Is Nothing AndAlso Not str_selectedItem.Contains(item.Value) Then str_selectedItem += item.Value & "||"
                 a_dtrw_actividades = a_dtt_actividades.Select("id='" & item.Value & "'")
                 If a_dtrw_actividades.Length = 0 Then
                     a_dtt_actividades.Rows.Add(a_dtt_actividades.NewRow())
@@ -356,9 +356,10 @@ Partial Class interfaces_servicio_reporte
         dtt_tablaActividades.Columns.Add("esUrgente", GetType(Double))
 
         For Each row As DataRow In dtt_itemsDocumento.Rows
-            ' Keeps only items that have a catalog and whose subtype belongs to catalog type 3.
-            ' "And" evaluates both tests every time.
-            If row("id_catalogo") > 0 And Array.IndexOf(arr_subtipo, row("id_subtipocatalogo").ToString) <> -1 Then
+            ' Keeps only items that have a catalog, whose subtype belongs to catalog type 3 and that
+            ' are not listed yet (a parent may already be in as an ancestor). "And" evaluates every
+            ' test every time.
+            If row("id_catalogo") > 0 And Array.IndexOf(arr_subtipo, row("id_subtipocatalogo").ToString) <> -1 And Not arr_listaItems.Contains(row("id")) Then
                 dtr_fila = dtt_tablaActividades.NewRow
                 dtr_fila("item") = row("item")
                 dtr_fila("id") = row("id")
@@ -406,6 +407,7 @@ Partial Class interfaces_servicio_reporte
             lbl_cantidadCatalogo.Visible = False
             lbl_catalogo.Visible = False
             txt_sugeridos.Visible = False
+            txt_listaCatalogos.Visible = False
         End If
 
     End Sub
