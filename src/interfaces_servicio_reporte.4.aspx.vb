@@ -142,9 +142,6 @@ Partial Public Class interfaces_servicio_reporte
         End If
         Dim idDocumentoRelacionado As Integer
         idDocumentoRelacionado = Me.Request.QueryString.Item("idot")
-        If a_str_valoresIngre = "" Then
-            a_str_valoresIngre = "0"
-        End If
         a_dtt_valoresAnte = capadatos.samm_datos.doc_itemDocumento.f_dttdoc_itemDocumentos("active = 1 and id_documento = " & idDocumentoRelacionado & " and id_catalogo in (" & f_str_listaIds(a_str_valoresIngre) & ") ", , , web.f_str_empresaActual)
 
         Dim objDiario As samcore.IDiarioTecnico
@@ -188,13 +185,13 @@ Partial Public Class interfaces_servicio_reporte
     ''' <summary>
     ''' Keeps only the comma-separated pieces that parse as whole numbers under the invariant
     ''' culture and rebuilds them without spaces or leading zeros, so " 3, x,07" becomes "3,7".
-    ''' Nothing gives an empty string.
+    ''' Nothing, or a list without a number, gives "0", so an in (...) filter always gets a value.
     ''' </summary>
     Private Function f_str_listaIds(ByVal p_str_lista As String) As String
 
         Dim ids As New System.Collections.Generic.List(Of String)
         If p_str_lista Is Nothing Then
-            Return ""
+            Return "0"
         End If
         For Each pieza As String In p_str_lista.Split(","c)
             Dim valor As Long
@@ -202,6 +199,9 @@ Partial Public Class interfaces_servicio_reporte
                 ids.Add(valor.ToString(Globalization.CultureInfo.InvariantCulture))
             End If
         Next
+        If ids.Count = 0 Then
+            ids.Add("0")
+        End If
         Return String.Join(",", ids.ToArray)
 
     End Function
@@ -340,9 +340,6 @@ Partial Public Class interfaces_servicio_reporte
 
             Dim idDocumentoRelacionado As Integer
             idDocumentoRelacionado = Me.Request.QueryString.Item("idot")
-            If a_str_valoresIngre = "" Then
-                a_str_valoresIngre = "0"
-            End If
             a_dtt_valoresAnte = capadatos.samm_datos.doc_itemDocumento.f_dttdoc_itemDocumentos("active = 1 and id_documento = " & idDocumentoRelacionado & " and id_catalogo in (" & f_str_listaIds(a_str_valoresIngre) & ") ", , , web.f_str_empresaActual)
 
             'Crea el reporte
