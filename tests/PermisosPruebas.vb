@@ -1,5 +1,5 @@
 ' Quién puede reportar (estado de la orden, contratistas), el botón de archivos, las secciones y el canal
-' de servicio, sobre los datos de ejemplo (tests/datos.sql, bloque "issue 12").
+' de servicio, sobre los datos de ejemplo (tests/datos.sql, bloque "who may report").
 <Collection("sitio")>
 Public Class PermisosPruebas
     Private Const c_str_pagina As String = "/interfaces/servicio/reportes/servicio_reporte.aspx"

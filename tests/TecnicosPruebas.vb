@@ -1,4 +1,4 @@
-' Pruebas de los técnicos del reporte y del reporte abierto desde una programación (issue 5).
+' Pruebas de los técnicos del reporte y del reporte abierto desde una programación.
 <Collection("sitio")>
 Public Class TecnicosPruebas
     Private Const c_str_pagina As String = "/interfaces/servicio/reportes/servicio_reporte.aspx"

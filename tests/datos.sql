@@ -123,7 +123,7 @@ INSERT INTO [ort_programacion] (id, eid, programacion, comentario, id_tipoProgra
     (1, '01', 'Visita preventiva', 'Revisar el compresor C-100', 3, 1, 1,
      datetime(date('now', 'localtime'), '+30 minutes'), datetime(date('now', 'localtime'), '+150 minutes'), 2);
 
--- issue 12
+-- who may report
 -- OT-1200: order 1 closed; OT-1201: provider 1200 on equipment 1200 (serviced by 1200); OT-1202: provider
 -- 1200 on equipment 1 (serviced by provider 1); an inactive channel. Company '12' lists only the sections
 -- information, checklist and service channel, with its own channels; tecnico12 signs in there.
@@ -147,7 +147,7 @@ INSERT INTO [gen_config] (eid, modulo, config, valor, descripcion) VALUES
     ('12', 'ots', 'documentoparaot', '1,2,14', 'Secciones del reporte de servicio'),
     ('12', 'ots', 'registrosEnCheckList', '50', 'Máximo de registros mostrados en una lista');
 INSERT INTO [cat_pruebaCheckList] (id, eid, pruebaCheckList) VALUES (1200, '12', 'Lista de la empresa 12');
--- issue 5
+-- technicians and schedules
 -- contratista2: group 2 like contratista1 but no contact of provider 1 (a contractor sees only its own)
 INSERT INTO [seg_usuario] (id, eid, usuario, nombre, id_grupo, id_cargo, id_rol, habilitado) VALUES
     (500, '01', 'contratista2', 'Marta Ríos', 2, 2, 2, 1);
@@ -162,7 +162,7 @@ INSERT INTO [doc_documento.ot] (id, eid, id_equipo, id_tercero_proveedor, diagno
 -- UPDATE of schema.sql's documentoparaot: times (5) before technicians (4), so a report opened with
 -- ?prog=N ticks the schedule's activities in the activity grid already loaded
 UPDATE [gen_config] SET valor = '1,2,3,5,4,6,7,8,9,10,11,12,13,14,15,16,17,18' WHERE eid = '01' AND config = 'documentoparaot';
--- issue 10
+-- survey and suggested catalogs
 -- survey 1000 of the order's subtype, answered on order 1: its questions go by orden (1002 first), 1001 and
 -- option 1002 are inactive
 INSERT INTO [doc_evaluacion] (id, eid, evaluacion, id_subTipodocumento) VALUES (1000, '01', 'Seguridad en sitio', 1);
@@ -179,7 +179,7 @@ INSERT INTO [doc_documento_opcionRespuesta] (id, eid, id_documento, id_pregunta,
 INSERT INTO [cat_subtipoCatalogo] (id, eid, subtipoCatalogo, id_tipoCatalogo) VALUES (1000, '01', 'Herramientas de mano', 2);
 WITH RECURSIVE n(i) AS (SELECT 1000 UNION ALL SELECT i + 1 FROM n WHERE i < 1050)
 INSERT INTO [cat_catalogo] (id, eid, catalogo, codigoInventario, id_subtipoCatalogo) SELECT i, '01', 'Llave ' || (i - 999), 'HER-' || i, 1000 FROM n;
--- issue 9
+-- failures and expenses
 -- a failure of another catalog (not listed for order 1), a rental expense item (never listed) and the last expense, number 41
 INSERT INTO [equ_falla] (id, eid, falla) VALUES (900, '01', 'Vibración excesiva');
 INSERT INTO [equ_analisisFalla] (id, eid, [id_catalogo.equipo], id_falla, id_falla_causa, id_falla_efecto) VALUES (900, '01', 11, 900, 0, 0);
@@ -187,7 +187,7 @@ INSERT INTO [cat_catalogo] (id, eid, catalogo, codigoInventario, codigo, id_subt
 INSERT INTO [cat_catalogo.otro] (id, eid, [catalogo.otro], costo, periodoalquiler) VALUES (900, '01', 'Alquiler de andamio', 150000, 1);
 INSERT INTO [gas_gasto] (id, eid, gasto, concepto, numero, fecha_ff, id_tipogasto, id_estadoTipoDocumento, id_usuario_solicitante) VALUES
     (900, '01', 'OT-1000', 'Viáticos de la visita anterior', 41, datetime('now', 'localtime', '-30 days'), 2, 1, 1);
--- issue 8
+-- equipment components
 -- order 800 (OT-1800): pump 800 (catalog 11, no hour meter) with component 801, which has component 802
 INSERT INTO [equ_equipo] (id, eid, equipo, id_equipo, [id_catalogo.equipo], id_estadoEquipo, id_tercero, id_tercero_servicio, id_sucursal) VALUES
     (800, '01', 'Bomba B-800', 0, 11, 1, 2, 1, 1),
@@ -196,7 +196,7 @@ INSERT INTO [equ_equipo] (id, eid, equipo, id_equipo, [id_catalogo.equipo], id_e
 INSERT INTO [doc_documento] (id, eid, prefijo, documento_numero, documento, id_subtipoDocumento, id_usuario_asignado, id_estadoTipoDocumento) VALUES
     (800, '01', 'OT', 1800, 'Revisión de la bomba B-800', 1, 1, 1);
 INSERT INTO [doc_documento.ot] (id, eid, id_equipo, id_tercero_proveedor, diagnosticoInicial) VALUES (800, '01', 800, 1, 'Vibración en el motor');
--- issue 6
+-- activities
 -- work order 600 (OT-1600): 50 lubrication points, more than registrosEnCheckList (50) rows once its category
 -- header is added, so only the search box shows; retired from the catalog (active 0) so the show-all list stays short.
 -- work order 601 (OT-1601): no activities.
@@ -212,7 +212,7 @@ INSERT INTO [doc_documento.ot] (id, eid, id_equipo, id_tercero_proveedor, diagno
     (600, '01', 1, 1, ''), (601, '01', 1, 1, '');
 INSERT INTO [doc_itemDocumento] (id, eid, id_documento, itemDocumento, id_itemDocumento_superior, id_catalogo, cantidadPlaneado, cantidadEjecutado)
     SELECT id, '01', 600, catalogo, 0, id, 0.1, 0 FROM [cat_catalogo] WHERE id BETWEEN 600 AND 649;
--- issue 7
+-- checklists
 -- checklists offered: order 700 (OT-1700) on equipment 700 of catalog 11, which defines no checklist, so every
 -- active list is offered (700 is inactive); order 701 (OT-1701) has list 2 attached; order 702 (OT-1702) has list 1
 -- attached with values stored; company '07' (tecnico700, order 703) has no checklist at all
@@ -238,7 +238,7 @@ INSERT INTO [seg_usuario] (id, eid, usuario, nombre, id_grupo, id_cargo, id_rol,
 INSERT INTO [gen_config] (eid, modulo, config, valor, descripcion) VALUES
     ('07', 'ots', 'documentoparaot', '1,2', 'Secciones del reporte de servicio'),
     ('07', 'ots', 'registrosEnCheckList', '50', 'Máximo de registros mostrados en una lista');
--- issue 11
+-- saving the report
 -- order 1100 (OT-1100) of equipment 1 for tecnico1; its subtype 1100 records auxiliary quantities
 INSERT INTO [doc_subtipoDocumento] (id, eid, subtipoDocumento, id_tipoDocumento, cantidadAuxiliar) VALUES (1100, '01', 'Mantenimiento por cantidades', 1, 1);
 INSERT INTO [doc_documento] (id, eid, prefijo, documento_numero, documento, id_subtipoDocumento, id_usuario_asignado, id_estadoTipoDocumento) VALUES
