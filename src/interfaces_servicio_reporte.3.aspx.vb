@@ -132,7 +132,7 @@ Partial Public Class interfaces_servicio_reporte
         End If
     End Sub
 
-    Private Function s_guardarTarea(ByVal p_int_reporte As Integer, ByVal p_int_ot As Integer) As String
+    Private Function f_str_guardarTarea(ByVal p_int_reporte As Integer, ByVal p_int_ot As Integer) As String
         Dim l_doc_documentoOt As New doc_documento_ot(CInt(Request.QueryString("idot")), -1)
         Dim l_str_mensajeError As String = ""
         Dim l_dtt_tareas As DataTable
@@ -262,7 +262,7 @@ Partial Public Class interfaces_servicio_reporte
     ''' The survey header is upserted: an existing record for this document and survey is updated,
     ''' otherwise a new one is inserted. Answers are then upserted per question.
     ''' </summary>
-    Private Function s_guardarEncuesta(ByVal p_int_reporte As Integer, ByVal p_int_ot As Integer) As String
+    Private Function f_str_guardarEncuesta(ByVal p_int_reporte As Integer, ByVal p_int_ot As Integer) As String
         Dim l_reportado As New doc_documento_ot(CInt(Request.QueryString("idot")), -1)
         Dim l_str_mensajeError As String = ""
         Dim l_dtt_docEvaluacionDocumento As DataTable = doc_documento_evaluacion.f_dttdoc_documento_evaluaciones("id_documento=" & l_reportado.a_int_id & " and id_evaluacion=" & CInt(drp_evaluacion.SelectedValue), "", "", web.f_str_empresaActual("doc_documento"))

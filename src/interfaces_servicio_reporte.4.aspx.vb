@@ -284,7 +284,7 @@ Partial Public Class interfaces_servicio_reporte
     ''' Returns the idot order id, followed by the new report id when creation succeeds. When
     ''' validation fails, the list is empty.
     ''' </summary>
-    Private Function s_crearreporte_firma() As System.Collections.ArrayList
+    Private Function f_arr_crearreporte_firma() As System.Collections.ArrayList
 
         Dim msg As String = f_str_validaciones()
         Dim idReporte As Integer = 0
@@ -368,10 +368,10 @@ Partial Public Class interfaces_servicio_reporte
 
     End Function
     ''' <summary>
-    ''' Same flow as s_crearreporte_firma, but with no order. The document id is 0, and 0 is sent in
+    ''' Same flow as f_arr_crearreporte_firma, but with no order. The document id is 0, and 0 is sent in
     ''' place of idot when storing the reading.
     ''' </summary>
-    Private Function s_crearreporte_firmaDedesProgramacion() As System.Collections.ArrayList
+    Private Function f_arr_crearreporte_firmaDesdeProgramacion() As System.Collections.ArrayList
 
         Dim msg As String = f_str_validaciones()
         Dim idReporte As Integer = 0
@@ -393,7 +393,7 @@ Partial Public Class interfaces_servicio_reporte
                 End If
             End If
             Dim tecnicosTexto As String = samm_logica.Aplicacion.f_str_parametroGeneral(samm_logica.enu_config.responsableDatos.ToString, "ots", web.f_str_empresaActual)
-            ' Document id 0 takes the first place that idot fills in s_crearreporte_firma.
+            ' Document id 0 takes the first place that idot fills in f_arr_crearreporte_firma.
             idsReportes.Add(0)
 
 

@@ -61,7 +61,7 @@ Partial Class interfaces_servicio_reporte
             s_cargargrillatecnicos()
             cargarDrptecnicos()
 
-            f_dtt_obtenerProgramadas(True)
+            s_cargarProgramadas(True)
         End If
     End Sub
 

@@ -17,7 +17,7 @@ Partial Class interfaces_servicio_reporte
 
 
     'tiempos total
-    Protected Sub lnl_firmar_Click(sender As Object, e As EventArgs) Handles lnk_firmar.Click
+    Protected Sub lnk_firmar_Click(sender As Object, e As EventArgs) Handles lnk_firmar.Click
 
         ' VB string comparison treats Nothing as an empty string, so an absent idot and an empty
         ' idot both fall through to the schedule check.
@@ -30,7 +30,7 @@ Partial Class interfaces_servicio_reporte
                 'validar tiempos
                 m_str_errores = f_str_ajustarTiempoGuardar()
                 If m_str_errores = "" Then
-                    Dim m_arr_intResultados As ArrayList = s_crearreporte_firma()
+                    Dim m_arr_intResultados As ArrayList = f_arr_crearreporte_firma()
                     ' Auxiliary quantities are written after the report is created. The schedule
                     ' path below never calls this.
                     s_colocarTiempoCantidadAuxiliar()
@@ -63,7 +63,7 @@ Partial Class interfaces_servicio_reporte
                     m_str_errores = f_str_ajustarTiempoGuardar()
 
                     If m_str_errores = "" Then
-                        Dim m_arr_intResultados As ArrayList = s_crearreporte_firmaDedesProgramacion()
+                        Dim m_arr_intResultados As ArrayList = f_arr_crearreporte_firmaDesdeProgramacion()
                         If m_arr_intResultados.Count <> 0 Then
                             '--generamos reporte
                             Dim m_int_rpt As Integer = reportes.samm_logica.RFI.f_int_idReporteXRDL("formatos/reporteTecnico", f_str_empresaActual("rep_reporte"))
@@ -111,7 +111,7 @@ Partial Class interfaces_servicio_reporte
 
     End Sub
 
-    Protected Sub hActividad_ValueChanged(sender As Object, e As EventArgs) Handles hActividad.TextChanged
+    Protected Sub hActividad_TextChanged(sender As Object, e As EventArgs) Handles hActividad.TextChanged
         If div_tiempos.Visible = True Then
             Dim m_str_actividad As String = hActividad.Text
             ' The hidden value is expected as id|...|name: part 0 is the id and part 2 the
@@ -151,7 +151,7 @@ Partial Class interfaces_servicio_reporte
     End Sub
 
 
-    Protected Sub hCatalogo_ValueChanged(sender As Object, e As EventArgs) Handles hCatalogo.TextChanged
+    Protected Sub hCatalogo_TextChanged(sender As Object, e As EventArgs) Handles hCatalogo.TextChanged
 
         If div_sugeridos.Visible = True Then
             ' Index 0 of the document list is not a real type, so a catalog item can only be added

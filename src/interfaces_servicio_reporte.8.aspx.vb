@@ -157,7 +157,7 @@ Partial Public Class interfaces_servicio_reporte
     ''' <summary>
     ''' Proceso que carga la informacion planeada para cada programacion. 
     ''' </summary>
-    Private Sub f_dtt_obtenerProgramadas(Optional ByVal a_bol_checks As Boolean = False)
+    Private Sub s_cargarProgramadas(Optional ByVal p_bol_checks As Boolean = False)
         Dim l_dtt_programadas As DataTable = Nothing
         Dim l_int_prog As Integer = 0
         ' A missing or non-numeric Prog leaves 0.
@@ -170,8 +170,8 @@ Partial Public Class interfaces_servicio_reporte
             " (duracion),(id ", "", " distinct [id_catalogo.actividad] as 'id_catalogo' ,duracion,id, [cat_catalogo.actividad_catalogo.actividad] as 'item', 0 as cantidadPlaneado ", web.f_str_empresaActual)
         If l_dtt_programadas.Rows.Count > 0 Then
             For Each l_row_programada As DataRow In l_dtt_programadas.Rows
-                ' Without a_bol_checks the loop only reads the programming and changes nothing.
-                If a_bol_checks Then
+                ' Without p_bol_checks the loop only reads the programming and changes nothing.
+                If p_bol_checks Then
                     Dim l_dtt_consulta As DataTable = samm_datos.cat_catalogo.f_dttcat_catalogos("id=" & l_row_programada("id_catalogo"), "", "catalogo, codigoInventario", web.f_str_empresaActual)
                     If l_dtt_consulta.Rows.Count > 0 Then
                         If a_dtt_actividades Is Nothing Then

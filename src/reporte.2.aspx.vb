@@ -172,9 +172,9 @@ Partial Public Class interfaces_servicio_reporte
                 Case enu_config.variables
                     l_str_resultado = l_str_resultado & f_str_guardarvariables(p_int_reporte, p_int_ot)
                 Case enu_config.encuestas
-                    l_str_resultado = l_str_resultado & s_guardarEncuesta(p_int_reporte, p_int_ot)
+                    l_str_resultado = l_str_resultado & f_str_guardarEncuesta(p_int_reporte, p_int_ot)
                 Case enu_config.programar
-                    l_str_resultado = l_str_resultado & s_guardarTarea(p_int_reporte, p_int_ot)
+                    l_str_resultado = l_str_resultado & f_str_guardarTarea(p_int_reporte, p_int_ot)
                 Case enu_config.gastos
                     If grd_gastos.Rows.Count > 0 Then
                         l_str_resultado = l_str_resultado + f_str_crearGasto(p_int_reporte, p_int_ot)
@@ -182,7 +182,7 @@ Partial Public Class interfaces_servicio_reporte
 
                 Case enu_config.sugeridos
                     If div_sugeridos.Visible = True Then
-                        l_str_resultado = l_str_resultado & s_agregarSugeridos(p_int_reporte)
+                        l_str_resultado = l_str_resultado & f_str_agregarSugeridos(p_int_reporte)
                     End If
                 Case enu_config.estadoEquipo
                     If div_Estado.Visible = True Then

@@ -14,7 +14,7 @@ Partial Class interfaces_servicio_reporte
     Inherits FormularioASPX
 
 #Region "CONTROLES"
-    Protected Sub cbl_actividades_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Protected Sub chb_actividad_CheckedChanged(sender As Object, e As EventArgs)
         Dim a_dttr_actividades() As DataRow
         If (a_dtt_actividades Is Nothing) Then
             a_dtt_actividades = New DataTable
@@ -70,7 +70,7 @@ Partial Class interfaces_servicio_reporte
         If CInt(Request.QueryString("idot")) > 0 Then s_ejecutaScriptCheck(a_dtt_tiempos)
     End Sub
 
-    Protected Sub cbl_seleccionTodo_Click(sender As Object, e As EventArgs) Handles cbl_selecTodo.CheckedChanged
+    Protected Sub cbl_selecTodo_CheckedChanged(sender As Object, e As EventArgs) Handles cbl_selecTodo.CheckedChanged
         If a_dtt_actividades Is Nothing Then
             a_dtt_actividades = New DataTable
             a_dtt_actividades.Columns.Add("actividad")
@@ -277,7 +277,7 @@ Partial Class interfaces_servicio_reporte
         End If
 
     End Sub
-    Public Function s_agregarSugeridos(p_idReporte As Integer) As String
+    Public Function f_str_agregarSugeridos(p_idReporte As Integer) As String
         ' Item sugeridos
         Dim str_mensaje As String = ""
         ' An empty suggestions grid inserts nothing and returns "".

@@ -179,7 +179,7 @@
                 <Columns>
                     <asp:TemplateField>
                         <ItemTemplate>
-                            <asp:CheckBox ID="chb_actividad" runat="server" Text='<%# Eval("textoDescripcion") %>' AutoPostBack="true" OnCheckedChanged="cbl_actividades_SelectedIndexChanged" />
+                            <asp:CheckBox ID="chb_actividad" runat="server" Text='<%# Eval("textoDescripcion") %>' AutoPostBack="true" OnCheckedChanged="chb_actividad_CheckedChanged" />
                             <asp:Label ID="lbl_id" runat="server" Text='<%# Eval("idCatalogo") %>' Visible="false" />
                             <asp:Label ID="lbl_valor" runat="server" Text='<%# Eval("codigoInventario") %>' Visible="false" />
                         </ItemTemplate>
