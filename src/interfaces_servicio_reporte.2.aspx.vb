@@ -236,12 +236,12 @@ Partial Public Class interfaces_servicio_reporte
                     For Each fila As GridViewRow In grd_tiempos.Rows
                         ' The grid template must contain these control IDs; otherwise FindControl
                         ' returns Nothing and the Enabled assignment throws.
-                        Dim txt_Codigo As TextBox = CType(fila.FindControl("txt_horaFinActividad"), TextBox)
-                        txt_Codigo.Enabled = False
-                        txt_Codigo = CType(fila.FindControl("txt_horaInicioActividad"), TextBox)
-                        txt_Codigo.Enabled = False
-                        txt_Codigo = CType(fila.FindControl("txt_duracion"), TextBox)
-                        txt_Codigo.Enabled = False
+                        Dim txt_tiempo As TextBox = CType(fila.FindControl("txt_horaFinActividad"), TextBox)
+                        txt_tiempo.Enabled = False
+                        txt_tiempo = CType(fila.FindControl("txt_horaInicioActividad"), TextBox)
+                        txt_tiempo.Enabled = False
+                        txt_tiempo = CType(fila.FindControl("txt_duracion"), TextBox)
+                        txt_tiempo.Enabled = False
 
 
                     Next
@@ -456,7 +456,7 @@ Partial Public Class interfaces_servicio_reporte
                                 Else
                                     ' In an unchanged row the cursor advances to its stored end,
                                     ' so later edited rows chain from it.
-                                    t_hora_reporte = CType(CType(fila_2("hora_fin"), String), DateTime)
+                                    t_hora_reporte = CType(fila_2("hora_fin"), DateTime)
                                 End If
                             End If
                         End If

@@ -8,10 +8,10 @@ Partial Public Class interfaces_servicio_reporte
 
         Dim msg As String = ""
         Dim tecnicosTexto As String = samm_logica.Aplicacion.f_str_parametroGeneral(samm_logica.enu_config.responsableDatos.ToString, "ots", web.f_str_empresaActual)
-        Dim equipos As New System.Collections.ArrayList
+        Dim documentos As New System.Collections.ArrayList
         ' A scheduled visit has no work order, so the only document id is 0. That 0 is also what
         ' f_str_guardarSecciones receives.
-        equipos.Add(0)
+        documentos.Add(0)
 
         Dim tecnicos As New System.Collections.ArrayList
 
@@ -21,7 +21,7 @@ Partial Public Class interfaces_servicio_reporte
         If tecnicosTexto.Contains(enu_catalogos.usuario) Then
             For Each row As DataRow In a_dtt_tecnicos.Rows
                 ' Only the part of the id before the first "|" is kept, so "15|x" gives "15".
-                tecnicos.Add(row.Item("id").ToString.Split("|")(0))
+                tecnicos.Add(row.Item("id").ToString.Split(m_str_separadorTecnicos)(0))
             Next
         Else
             Dim usuario As capadatos.samm_datos.seg_usuario
@@ -55,11 +55,11 @@ Partial Public Class interfaces_servicio_reporte
         ' When the service-channel block is visible, the variant that takes the selected channel
         ' is called. It does not receive the Prog value.
         If div_canalServicio.Visible Then
-            msg = msg & objDiario.f_str_crearReporteTecnicoServ(equipos, actividades, tecnicos, CDate(txt_inicio.Text & " " & txt_horaInicio.Text), Me.f_dbl_duracionDigitada, txt_trabajos.Text, txt_recomendaciones.Text, txt_diagnostico.Text, txt_compromisos.Text, False, False, txt_codigo.Text, , txt_comentario.Text,
+            msg = msg & objDiario.f_str_crearReporteTecnicoServ(documentos, actividades, tecnicos, CDate(txt_inicio.Text & " " & txt_horaInicio.Text), Me.f_dbl_duracionDigitada, txt_trabajos.Text, txt_recomendaciones.Text, txt_diagnostico.Text, txt_compromisos.Text, False, False, txt_codigo.Text, , txt_comentario.Text,
                                                                 hdd_oriY.Value, hdd_oriX.Value, drp_canalServicio.SelectedValue)
         Else
             ' CInt throws if Prog is present but not numeric.
-            msg = msg & objDiario.f_str_crearReporteTecnico(equipos, actividades, tecnicos, CDate(txt_inicio.Text & " " & txt_horaInicio.Text), Me.f_dbl_duracionDigitada, txt_trabajos.Text, txt_recomendaciones.Text, txt_diagnostico.Text, txt_compromisos.Text, False, False, txt_codigo.Text, CInt(Request.QueryString.Item("Prog")), txt_comentario.Text,
+            msg = msg & objDiario.f_str_crearReporteTecnico(documentos, actividades, tecnicos, CDate(txt_inicio.Text & " " & txt_horaInicio.Text), Me.f_dbl_duracionDigitada, txt_trabajos.Text, txt_recomendaciones.Text, txt_diagnostico.Text, txt_compromisos.Text, False, False, txt_codigo.Text, CInt(Request.QueryString.Item("Prog")), txt_comentario.Text,
                                                             hdd_oriY.Value, hdd_oriX.Value)
         End If
 
@@ -72,7 +72,7 @@ Partial Public Class interfaces_servicio_reporte
             a_int_id_reporte = msg.Split("|")(1)
             ' msg is replaced here, so the creation reply is dropped and only the result of saving
             ' the sections remains.
-            msg = f_str_guardarSecciones(idReporte, equipos.Item(0))
+            msg = f_str_guardarSecciones(idReporte, documentos.Item(0))
         End If
 
         ' A creation or section error is shown and the page stays; otherwise it returns to the
@@ -113,16 +113,16 @@ Partial Public Class interfaces_servicio_reporte
             End If
         End If
         Dim tecnicosTexto As String = samm_logica.Aplicacion.f_str_parametroGeneral(samm_logica.enu_config.responsableDatos.ToString, "ots", web.f_str_empresaActual)
-        Dim equipos As New System.Collections.ArrayList
+        Dim documentos As New System.Collections.ArrayList
         ' CInt throws if idot is missing or not numeric. The order id becomes the first item and
         ' is passed to f_str_guardarSecciones.
-        equipos.Add(CInt(Me.Request.QueryString.Item("idot")))
+        documentos.Add(CInt(Me.Request.QueryString.Item("idot")))
         Dim tecnicos As New System.Collections.ArrayList
 
 
         If tecnicosTexto.Contains(enu_catalogos.usuario) Then
             For Each row As DataRow In a_dtt_tecnicos.Rows
-                tecnicos.Add(row.Item("id").ToString.Split("|")(0))
+                tecnicos.Add(row.Item("id").ToString.Split(m_str_separadorTecnicos)(0))
             Next
         Else
             Dim usuario As capadatos.samm_datos.seg_usuario
@@ -149,10 +149,10 @@ Partial Public Class interfaces_servicio_reporte
 
         Dim idReporte As Integer
         If div_canalServicio.Visible Then
-            msg = msg & objDiario.f_str_crearReporteTecnicoServ(equipos, actividades, tecnicos, CDate(txt_inicio.Text & " " & txt_horaInicio.Text), Me.f_dbl_duracionDigitada, txt_trabajos.Text, txt_recomendaciones.Text, txt_diagnostico.Text, txt_compromisos.Text, False, False, Me.txt_codigo.Text, , Me.txt_comentario.Text,
+            msg = msg & objDiario.f_str_crearReporteTecnicoServ(documentos, actividades, tecnicos, CDate(txt_inicio.Text & " " & txt_horaInicio.Text), Me.f_dbl_duracionDigitada, txt_trabajos.Text, txt_recomendaciones.Text, txt_diagnostico.Text, txt_compromisos.Text, False, False, Me.txt_codigo.Text, , Me.txt_comentario.Text,
                                                                 hdd_oriY.Value, hdd_oriX.Value, Me.drp_canalServicio.SelectedValue)
         Else
-            msg = msg & objDiario.f_str_crearReporteTecnico(equipos, actividades, tecnicos, CDate(txt_inicio.Text & " " & txt_horaInicio.Text), Me.f_dbl_duracionDigitada, txt_trabajos.Text, txt_recomendaciones.Text, txt_diagnostico.Text, txt_compromisos.Text, False, False, Me.txt_codigo.Text, CInt(Request.QueryString.Item("Prog")), Me.txt_comentario.Text,
+            msg = msg & objDiario.f_str_crearReporteTecnico(documentos, actividades, tecnicos, CDate(txt_inicio.Text & " " & txt_horaInicio.Text), Me.f_dbl_duracionDigitada, txt_trabajos.Text, txt_recomendaciones.Text, txt_diagnostico.Text, txt_compromisos.Text, False, False, Me.txt_codigo.Text, CInt(Request.QueryString.Item("Prog")), Me.txt_comentario.Text,
                                                             hdd_oriY.Value, hdd_oriX.Value)
         End If
 
@@ -160,7 +160,7 @@ Partial Public Class interfaces_servicio_reporte
         If msg.Contains(samcore.respuesta.ok.ToString) Then
             idReporte = msg.Split("|")(1)
             a_int_id_reporte = msg.Split("|")(1)
-            msg = f_str_guardarSecciones(idReporte, equipos.Item(0))
+            msg = f_str_guardarSecciones(idReporte, documentos.Item(0))
         End If
 
         ' This must run before the redirect below, because Response.Redirect ends the response and
@@ -242,13 +242,13 @@ Partial Public Class interfaces_servicio_reporte
     Private Function f_dbl_duracionDigitada() As Double
 
         Dim duracion As Double
-        If (CStr(txt_fin.Text) <> "" And CStr(txt_inicio.Text) <> "") Then
+        If (txt_fin.Text <> "" And txt_inicio.Text <> "") Then
             Dim fhInicio As DateTime
             fhInicio = CDate(txt_inicio.Text & " " & txt_horaInicio.Text)
             Dim fhFin As DateTime
             ' Only the date part of txt_fin, the text before its first space, is kept, so any time
             ' already in that box is dropped and txt_horaFin supplies the time.
-            fhFin = CDate(CStr(txt_fin.Text).Split(" ")(0) & " " & txt_horaFin.Text)
+            fhFin = CDate(txt_fin.Text.Split(" ")(0) & " " & txt_horaFin.Text)
             duracion = fhFin.Subtract(fhInicio).TotalHours
             lbl_tiemposMsg.Visible = False
         Else
@@ -302,7 +302,7 @@ Partial Public Class interfaces_servicio_reporte
                     ' An empty reading is sent as 0. Here the reading is stored whenever the
                     ' equipment id is positive, without checking manejaHorometro.
                     If txt_horometro.Text = "" Then
-                        txt_horometro.Text = CStr(0)
+                        txt_horometro.Text = "0"
                     End If
                     samm_logica.Equipo.f_str_actualizarHorometro(Me.a_equ_equipo.a_int_id, 0, CType(txt_horometro.Text, Double), CDate(txt_inicio.Text & " " & txt_horaInicio.Text), web.f_int_usuarioActual, samm_logica.enu_tipoTraza.pruebasFuncionales, "", Request.QueryString.Item("idot"), 0, a_equ_equipo.a_int_id_estadoEquipo)
                 End If
@@ -316,7 +316,7 @@ Partial Public Class interfaces_servicio_reporte
 
             If tecnicosTexto.Contains(enu_catalogos.usuario) Then
                 For Each row As DataRow In a_dtt_tecnicos.Rows
-                    tecnicos.Add(row.Item("id").ToString.Split("|")(0))
+                    tecnicos.Add(row.Item("id").ToString.Split(m_str_separadorTecnicos)(0))
                 Next
             Else
                 Dim usuario As capadatos.samm_datos.seg_usuario
@@ -387,7 +387,7 @@ Partial Public Class interfaces_servicio_reporte
             If Not Me.a_equ_equipo Is Nothing Then
                 If Me.a_equ_equipo.a_int_id > 0 Then
                     If txt_horometro.Text = "" Then
-                        txt_horometro.Text = CStr(0)
+                        txt_horometro.Text = "0"
                     End If
                     samm_logica.Equipo.f_str_actualizarHorometro(Me.a_equ_equipo.a_int_id, 0, CType(txt_horometro.Text, Double), CDate(txt_inicio.Text & " " & txt_horaInicio.Text), web.f_int_usuarioActual, samm_logica.enu_tipoTraza.pruebasFuncionales, "", 0, 0, a_equ_equipo.a_int_id_estadoEquipo)
                 End If
@@ -402,7 +402,7 @@ Partial Public Class interfaces_servicio_reporte
 
             If tecnicosTexto.Contains(enu_catalogos.usuario) Then
                 For Each row As DataRow In a_dtt_tecnicos.Rows
-                    tecnicos.Add(row.Item("id").ToString.Split("|")(0))
+                    tecnicos.Add(row.Item("id").ToString.Split(m_str_separadorTecnicos)(0))
                 Next
             Else
                 Dim usuario As capadatos.samm_datos.seg_usuario

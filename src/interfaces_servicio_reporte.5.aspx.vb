@@ -57,7 +57,7 @@ Partial Class interfaces_servicio_reporte
 
             a_dtt_tecnicos.Rows.Add(a_dtt_tecnicos.NewRow())
             a_dtt_tecnicos.Rows(a_dtt_tecnicos.Rows.Count - 1)("tecnico") = l_drw_programacion("nombre")
-            a_dtt_tecnicos.Rows(a_dtt_tecnicos.Rows.Count - 1)("id") = l_drw_programacion("usuario") & "|" & l_drw_programacion("id")
+            a_dtt_tecnicos.Rows(a_dtt_tecnicos.Rows.Count - 1)("id") = l_drw_programacion("usuario") & m_str_separadorTecnicos & l_drw_programacion("id")
             s_cargargrillatecnicos()
             cargarDrptecnicos()
 

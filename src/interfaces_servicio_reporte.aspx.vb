@@ -39,11 +39,11 @@ Partial Class interfaces_servicio_reporte
             ' The search window is one whole day, from midnight to the next midnight. A start of
             ' day D at 10:30 gives D 00:00 up to D+1 00:00. It defaults to today.
             a_dte_fecha = Now.ToString("dd/MM/yyyy 00:00")
-            Dim a_str_frecuencia As String = txt_inicio.Text & " " & txt_horaInicio.Text
+            Dim a_str_inicio As String = txt_inicio.Text & " " & txt_horaInicio.Text
 
             ' The typed start date replaces today only when both the start and end boxes are
             ' filled. When both boxes are empty the joined text is a single space.
-            If Not String.IsNullOrEmpty(a_str_frecuencia) AndAlso Not a_str_frecuencia = " " AndAlso Not txt_inicio.Text = "" AndAlso Not txt_fin.Text = "" Then
+            If Not String.IsNullOrEmpty(a_str_inicio) AndAlso Not a_str_inicio = " " AndAlso Not txt_inicio.Text = "" AndAlso Not txt_fin.Text = "" Then
                 a_dte_fecha = CDate(txt_inicio.Text & " " & txt_horaInicio.Text).ToString("dd/MM/yyyy 00:00")
 
             End If
@@ -81,7 +81,7 @@ Partial Class interfaces_servicio_reporte
                 a_dtt_tecnicos.Rows(a_dtt_tecnicos.Rows.Count - 1).Item("tecnico") = dtr_programacion.Item("nombre")
                 ' The id column holds "usuario|id", so both the login and the numeric id travel in
                 ' one value.
-                a_dtt_tecnicos.Rows(a_dtt_tecnicos.Rows.Count - 1).Item("id") = dtr_programacion.Item("usuario") & "|" & dtr_programacion.Item("id")
+                a_dtt_tecnicos.Rows(a_dtt_tecnicos.Rows.Count - 1).Item("id") = dtr_programacion.Item("usuario") & m_str_separadorTecnicos & dtr_programacion.Item("id")
             Next
 
             ' The assignee is used only when an order id was given and nobody is scheduled that
@@ -89,10 +89,10 @@ Partial Class interfaces_servicio_reporte
             If a_dtt_tecnicos.Rows.Count = 0 And Request.QueryString("idot") <> "" Then
                 Dim a_doc_ot As New doc_documento(Request.QueryString("idot"), -1)
                 If a_doc_ot.a_int_id_usuario_asignado > 0 Then
-                    Dim a_seg_usuario As New seg_usuario(CInt(a_doc_ot.a_int_id_usuario_asignado), -1)
+                    Dim a_seg_usuario As New seg_usuario(a_doc_ot.a_int_id_usuario_asignado, -1)
                     a_dtt_tecnicos.Rows.Add(a_dtt_tecnicos.NewRow)
                     a_dtt_tecnicos.Rows(a_dtt_tecnicos.Rows.Count - 1).Item("tecnico") = a_seg_usuario.a_str_nombre
-                    a_dtt_tecnicos.Rows(a_dtt_tecnicos.Rows.Count - 1).Item("id") = a_seg_usuario.a_str_usuario & "|" & a_seg_usuario.a_int_id
+                    a_dtt_tecnicos.Rows(a_dtt_tecnicos.Rows.Count - 1).Item("id") = a_seg_usuario.a_str_usuario & m_str_separadorTecnicos & a_seg_usuario.a_int_id
 
                 End If
 
@@ -105,7 +105,7 @@ Partial Class interfaces_servicio_reporte
                 Dim a_seg_usuario As New seg_usuario(f_int_usuarioActual, -1)
                 a_dtt_tecnicos.Rows.Add(a_dtt_tecnicos.NewRow)
                 a_dtt_tecnicos.Rows(a_dtt_tecnicos.Rows.Count - 1).Item("tecnico") = a_seg_usuario.a_str_nombre
-                a_dtt_tecnicos.Rows(a_dtt_tecnicos.Rows.Count - 1).Item("id") = a_seg_usuario.a_str_usuario & "|" & a_seg_usuario.a_int_id
+                a_dtt_tecnicos.Rows(a_dtt_tecnicos.Rows.Count - 1).Item("id") = a_seg_usuario.a_str_usuario & m_str_separadorTecnicos & a_seg_usuario.a_int_id
 
             End If
 
@@ -125,11 +125,11 @@ Partial Class interfaces_servicio_reporte
     Private Sub s_cargarchequeo()
 
         ' This starts True on every call and only the empty case below sets it False.
-        a_bol_noexisteChequeo = True
+        a_bol_existeChequeo = True
 
         Dim a_doc_ot As New doc_documento_ot(Request.QueryString("idot"), -1)
-        Dim a_equ_equipo As New equ_equipo(a_doc_ot.a_int_id_equipo, -1)
-        Dim a_dtt_chequeos As DataTable = cat_catalogo_equipo_pruebaCheckList.f_dttcat_catalogo_equipo_pruebaCheckListes("id_pruebaCheckList in (select id from cat_pruebaCheckList where active=1 ) and active=1 and [id_catalogo.equipo]=" & a_equ_equipo.a_int_id_catalogo_equipo, "", "id_pruebaCheckList as id_lista,cat_pruebaCheckList_pruebaCheckList as checklist", f_str_empresaActual("equ_equipo"))
+        Dim a_equ_equipoOt As New equ_equipo(a_doc_ot.a_int_id_equipo, -1)
+        Dim a_dtt_chequeos As DataTable = cat_catalogo_equipo_pruebaCheckList.f_dttcat_catalogo_equipo_pruebaCheckListes("id_pruebaCheckList in (select id from cat_pruebaCheckList where active=1 ) and active=1 and [id_catalogo.equipo]=" & a_equ_equipoOt.a_int_id_catalogo_equipo, "", "id_pruebaCheckList as id_lista,cat_pruebaCheckList_pruebaCheckList as checklist", f_str_empresaActual("equ_equipo"))
         Dim a_dtt_doc_ot_pruebaCheckList As DataTable = doc_documento_ot_pruebaCheckList.f_dttdoc_documento_ot_pruebaCheckListes("active=1 and [id_documento.ot] = " & a_doc_ot.a_int_id & " ", "", "id,id_pruebaCheckList,cat_pruebaCheckList_pruebaCheckList", f_str_empresaActual())
         Dim a_dtt_cat_pruebaCheckList As DataTable = cat_pruebaCheckList.f_dttcat_pruebaCheckListes("active=1 and id not in(select id_pruebaCheckList from [doc_documento.ot_pruebaCheckList] where active=1 and [id_documento.ot]=" & a_doc_ot.a_int_id & ")", "", "id,pruebaCheckList as lista", f_str_empresaActual("cat_pruebaCheckList"))
 
@@ -201,7 +201,7 @@ Partial Class interfaces_servicio_reporte
 
                 ' With no checklist to offer, the section is hidden.
                 div_chequeo.Visible = False
-                a_bol_noexisteChequeo = False
+                a_bol_existeChequeo = False
 
             End If
 

@@ -160,7 +160,7 @@ Partial Public Class interfaces_servicio_reporte
             Select Case CInt(l_str_config)
 
                 Case enu_config.chequeo
-                    If a_bol_noexisteChequeo Then
+                    If a_bol_existeChequeo Then
                         l_str_resultado = l_str_resultado + f_str_registrarchequeo(p_int_reporte, p_int_ot)
                     End If
                 Case enu_config.fallas
@@ -225,10 +225,10 @@ Partial Public Class interfaces_servicio_reporte
         p_obj_programa.a_dbl_duracion = f_dbl_duracionDigitada()
 
         For Each row As Data.DataRow In Me.a_dtt_tecnicos.Rows
-            If row.Item("id").ToString().Split("|").Length > 1 Then
-                p_obj_programa.a_int_id_usuario = row.Item("id").ToString().Split("|")(1)
+            If row.Item("id").ToString().Split(m_str_separadorTecnicos).Length > 1 Then
+                p_obj_programa.a_int_id_usuario = row.Item("id").ToString().Split(m_str_separadorTecnicos)(1)
             Else
-                p_obj_programa.a_int_id_usuario = row.Item("id").ToString().Split("|")(0)
+                p_obj_programa.a_int_id_usuario = row.Item("id").ToString().Split(m_str_separadorTecnicos)(0)
             End If
 
             Dim l_dtt_configvalidaotf As Data.DataTable

@@ -164,12 +164,12 @@ Partial Public Class interfaces_servicio_reporte
             ViewState("a_dtt_gastos") = value
         End Set
     End Property
-    Private Property a_bol_noexisteChequeo() As Boolean
+    Private Property a_bol_existeChequeo() As Boolean
         Get
-            Return CType(ViewState("a_bol_noexisteChequeo"), Boolean)
+            Return CType(ViewState("a_bol_existeChequeo"), Boolean)
         End Get
         Set(ByVal value As Boolean)
-            ViewState("a_bol_noexisteChequeo") = value
+            ViewState("a_bol_existeChequeo") = value
         End Set
     End Property
 
@@ -464,7 +464,7 @@ Partial Public Class interfaces_servicio_reporte
     ''' such as informacion, horometro, compromiso or codigo, are only shown and need no load.
     ''' </summary>
     Private Sub s_cargarsecciones()
-        Dim bol_combustible As Boolean = True
+        Dim bol_cargarTecnicos As Boolean = True
 #Region "carga valores"
         ''carga las variables
         Dim str_empresaparaOts As String
@@ -480,7 +480,7 @@ Partial Public Class interfaces_servicio_reporte
                     s_cargarFalla()
                 Case enu_documentosparaots.tecnicos
                     '' no cargar los tecnicos
-                    bol_combustible = False
+                    bol_cargarTecnicos = False
                     ' With a "prog" value the technicians come from that programming, which must
                     ' parse as Integer. Otherwise they load from the report.
                     If Me.Request.QueryString("prog") <> "" Then
@@ -518,7 +518,7 @@ Partial Public Class interfaces_servicio_reporte
 
 #Region "anterior"
         'carga tecnicos
-        If bol_combustible Then
+        If bol_cargarTecnicos Then
             If Me.Request.QueryString("prog") <> "" Then
                 s_enlazarDesdeProgramacion(CType(Me.Request.QueryString("prog"), Integer))
             End If
@@ -551,29 +551,28 @@ Partial Public Class interfaces_servicio_reporte
     ''' "/interfaces/servicio/reportes/servicio_reporte.aspx" gives "grupoUsuario_servicio_reporte".
     ''' </summary>
     Private Sub cargarDrptecnicos()
-        Dim arr_url, arr_archivo, str_texto As String()
+        Dim arr_preferencia, arr_archivo, arr_url As String()
         Dim str_url, str_archivo, str_llave, str_preferencia As String
         str_url = HttpContext.Current.Request.Url.AbsolutePath
 
-        str_texto = str_url.Split("/")
-        str_archivo = str_texto(str_texto.Length - 1)
+        arr_url = str_url.Split("/")
+        str_archivo = arr_url(arr_url.Length - 1)
         ' Only the part before the first dot is kept, so "servicio_reporte.aspx" yields
         ' "servicio_reporte".
         arr_archivo = str_archivo.Split(".")
 
-        str_llave = CType(enu_preferencias.grupoUsuario.ToString, String) + "_" + arr_archivo(0)
+        str_llave = enu_preferencias.grupoUsuario.ToString + "_" + arr_archivo(0)
 
         str_preferencia = web.f_str_leerPreferencia(str_llave)
 
-        arr_url = str_preferencia.Split(",")
+        arr_preferencia = str_preferencia.Split(",")
 
         ' The stored value is comma-separated, with the checkbox state first. It is used only when
         ' there are at least two parts. The first part must convert to Boolean ("True"/"False"),
         ' or CType throws.
-        If arr_url.Length > 1 Then
-            chb_grupo.Checked = CType(arr_url(0), Boolean)
-            Dim str_grupo As String = ""
-            str_grupo = seleccionarGrupoUsuario()
+        If arr_preferencia.Length > 1 Then
+            chb_grupo.Checked = CType(arr_preferencia(0), Boolean)
+            seleccionarGrupoUsuario()
         End If
 
     End Sub
