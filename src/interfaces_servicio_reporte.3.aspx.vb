@@ -21,9 +21,9 @@ Partial Public Class interfaces_servicio_reporte
         Dim l_str_valores As String = "-1"
         Dim l_str_valoresIngre As String = "-1"
         For Each l_drw_atrReporte As DataRow In f_dtt_GrillaATabla().Rows
-            Dim l_dttRuta As DataTable = doc_itemDocumento.f_dttdoc_itemDocumentos(
+            Dim l_dtt_items As DataTable = doc_itemDocumento.f_dttdoc_itemDocumentos(
                 "active = 1 and id_documento = " + CStr(l_int_ot) + " and id_catalogo = " & l_drw_atrReporte("id_catalogoActividad") & " ", "", "", web.f_str_empresaActual)
-            If l_dttRuta.Rows.Count <= 0 Then
+            If l_dtt_items.Rows.Count <= 0 Then
                 l_str_valores &= "," & l_drw_atrReporte("id_catalogoActividad")
             Else
                 l_str_valoresIngre &= "," & l_drw_atrReporte("id_catalogoActividad")
@@ -103,8 +103,8 @@ Partial Public Class interfaces_servicio_reporte
     Private Sub s_cargarEquipos()
         Dim l_doc_documentoOt As New doc_documento_ot(CInt(Request.QueryString("idot")), -1)
         Dim l_equ_equipo As New equ_equipo(l_doc_documentoOt.a_int_id_equipo, -1)
-        Dim ldtt_equipo As DataTable = Equipo.f_dtt_variablesAgrupadas(l_doc_documentoOt.a_int_id_equipo, web.f_str_empresaActual("cat_atributo"), web.f_int_usuarioActual(), 0, 0)
-        Dim ldtt_variablesAgrupadas As DataTable = f_dtt_AgruparSeccion(ldtt_equipo)
+        Dim ldtt_variables As DataTable = Equipo.f_dtt_variablesAgrupadas(l_doc_documentoOt.a_int_id_equipo, web.f_str_empresaActual("cat_atributo"), web.f_int_usuarioActual(), 0, 0)
+        Dim ldtt_variablesAgrupadas As DataTable = f_dtt_AgruparSeccion(ldtt_variables)
         ' The hour-meter label is shown only when the equipment's catalog handles an hour meter.
         lbl_horometro.Visible = Equipo.f_bol_manejaHorometro(l_equ_equipo.a_int_id_catalogo_equipo)
         'carga de componentes
@@ -228,18 +228,18 @@ Partial Public Class interfaces_servicio_reporte
         End If
     End Sub
 
-    Sub s_enlazarGrilla(ByVal bus_evalu_val As String)
-        Dim l_dtt_actividades As DataTable
-        l_dtt_actividades = doc_pregunta.f_dttdoc_preguntas("activa=1 and id_evaluacion=" & CInt(bus_evalu_val), "orden", "id,pregunta", web.f_str_empresaActual("doc_pregunta"))
+    Sub s_enlazarGrilla(ByVal p_str_idEvaluacion As String)
+        Dim l_dtt_preguntas As DataTable
+        l_dtt_preguntas = doc_pregunta.f_dttdoc_preguntas("activa=1 and id_evaluacion=" & CInt(p_str_idEvaluacion), "orden", "id,pregunta", web.f_str_empresaActual("doc_pregunta"))
         Dim l_int_orden As Integer = 1
-        For Each fila As DataRow In l_dtt_actividades.Rows
+        For Each fila As DataRow In l_dtt_preguntas.Rows
             ' Questions are numbered by their position in "orden" order, so the third one shows as
             ' "3. <text>". Only the displayed text changes.
             fila("pregunta") = "" & CStr(l_int_orden) & ". " & fila("pregunta")
             l_int_orden = l_int_orden + 1
         Next
         With dtlDatos
-            .DataSource = l_dtt_actividades
+            .DataSource = l_dtt_preguntas
             .DataBind()
         End With
     End Sub
@@ -323,8 +323,8 @@ Partial Public Class interfaces_servicio_reporte
 
     Private Sub s_cargarVariables()
         Dim l_reportado As New doc_documento_ot(CInt(Request.QueryString("idot")), -1)
-        Dim ldtt_equipo As DataTable = Equipo.f_dtt_variablesAgrupadas(l_reportado.a_int_id_equipo, web.f_str_empresaActual("cat_atributo"), web.f_int_usuarioActual(), 0, 0)
-        Dim ldtt_variablesAgrupadas As DataTable = f_dtt_AgruparSeccion(ldtt_equipo)
+        Dim ldtt_variables As DataTable = Equipo.f_dtt_variablesAgrupadas(l_reportado.a_int_id_equipo, web.f_str_empresaActual("cat_atributo"), web.f_int_usuarioActual(), 0, 0)
+        Dim ldtt_variablesAgrupadas As DataTable = f_dtt_AgruparSeccion(ldtt_variables)
         Dim dtt_Componentes As DataTable = f_dtt_ObtenerComponentes()
         'seccionVariable = 1... mostrar solo principal
         'seccionVariable = 2... mostrar solo componentes

@@ -198,23 +198,18 @@ Partial Public Class interfaces_servicio_reporte
         If Me.a_dtt_tecnicos Is Nothing Then Me.s_cargartecnicos(False)
         If String.IsNullOrEmpty(Me.txt_trabajos.Text) Then Return "<li>" & web.f_str_textoDesdeArchivoRecurso("res_mensajes", "faltatrabajos") & "</li>"
 
-        Dim l_str_mensaje As String
-
         Dim l_str_fechaInicio As String = Me.txt_inicio.Text & " " & Me.txt_horaInicio.Text, l_str_fechaFin As String = Me.txt_fin.Text & " " & Me.txt_horaFin.Text
         If String.IsNullOrEmpty(l_str_fechaInicio) Or String.IsNullOrEmpty(l_str_fechaFin) Or _
             l_str_fechaInicio.Trim(" ") = "" Or l_str_fechaFin.Trim(" ") = "" Then
-            l_str_mensaje = "<li>" & f_str_textoDesdeArchivoRecurso("res_etiquetas_ort", "seleccioneFecha") & "</li>"
-            Return l_str_mensaje
+            Return "<li>" & f_str_textoDesdeArchivoRecurso("res_etiquetas_ort", "seleccioneFecha") & "</li>"
         End If
 
         If CDate(txt_inicio.Text & " " & txt_horaInicio.Text) > Now() Or CDate(txt_fin.Text & " " & txt_horaFin.Text) > Now() Then
-            l_str_mensaje = "<li>" & f_str_textoDesdeArchivoRecurso("res_mensajes", "fechasfuturas") & "</li>"
-            Return l_str_mensaje
+            Return "<li>" & f_str_textoDesdeArchivoRecurso("res_mensajes", "fechasfuturas") & "</li>"
         End If
 
         If CDate(txt_inicio.Text & " " & txt_horaInicio.Text) > CDate(txt_fin.Text & " " & txt_horaFin.Text) Then
-            l_str_mensaje = "<li>" & f_str_textoDesdeArchivoRecurso("res_mensajes", "fechasfinmenor") & "</li>"
-            Return l_str_mensaje
+            Return "<li>" & f_str_textoDesdeArchivoRecurso("res_mensajes", "fechasfinmenor") & "</li>"
         End If
 
 
@@ -240,7 +235,7 @@ Partial Public Class interfaces_servicio_reporte
                 l_valcheck = CInt(l_cadena_config)
             Next
             If l_valcheck = 1 Then
-                l_int_validacru = Programacion.f_int_validarHorario(p_obj_programa, 6, web.f_str_empresaActual, False)
+                l_int_validacru = Programacion.f_int_validarHorario(p_obj_programa, Programacion.c_int_tipoReporteTecnico, web.f_str_empresaActual, False)
             Else
                 l_int_validacru = 0
             End If

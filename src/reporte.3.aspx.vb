@@ -9,10 +9,9 @@ Partial Public Class interfaces_servicio_reporte
 #Region "Métodos / Funciones Principales"
 
     Private Function f_str_guardarfallas(ByVal p_int_reporte As Integer, ByVal p_int_ot As Integer) As String
-        Dim drp_causas As CheckBoxList
-        Dim drp_efectos As CheckBoxList
+        Dim cbl_causas As CheckBoxList
+        Dim cbl_efectos As CheckBoxList
         Dim cbl_fallas As CheckBox
-        Dim str_resultado As String
         Dim rowActual As DataRow
         ' Takes the first active programming row for the report. If there is none, Rows(0) throws
         ' before anything is saved.
@@ -36,10 +35,10 @@ Partial Public Class interfaces_servicio_reporte
                 rowActual("ids_causas") = String.Empty
                 rowActual("ids_efectos") = String.Empty
 
-                drp_causas = row.FindControl("cbl_falla_causa")
-                drp_efectos = row.FindControl("cbl_falla_efecto")
+                cbl_causas = row.FindControl("cbl_falla_causa")
+                cbl_efectos = row.FindControl("cbl_falla_efecto")
 
-                For Each item As ListItem In drp_causas.Items
+                For Each item As ListItem In cbl_causas.Items
                     If item.Selected Then
                         ' Selected ids are joined with a trailing comma, which is trimmed below.
                         ' Example: causes 3 and 7 give "3,7". With nothing selected the field
@@ -52,7 +51,7 @@ Partial Public Class interfaces_servicio_reporte
                     rowActual("ids_causas") = rowActual("ids_causas").Substring(0, rowActual("ids_causas").Length - ",".Length)
                 End If
 
-                For Each item As ListItem In drp_efectos.Items
+                For Each item As ListItem In cbl_efectos.Items
                     If item.Selected Then
                         rowActual("ids_efectos") &= CInt(item.Value) & ","
                     End If
@@ -70,9 +69,7 @@ Partial Public Class interfaces_servicio_reporte
         ' report's programming row together with the collected rows.
         Dim falla As samcore.IFalla = samcore.FabricaFalla.obtenerFalla(web.f_int_usuarioActual, web.f_str_empresaActual, web.f_str_licencia(True))
 
-        str_resultado = falla.f_str_guardarFallasReporteTecnico(dtt_fallas, ort_ProgramacionActual)
-
-        Return str_resultado
+        Return falla.f_str_guardarFallasReporteTecnico(dtt_fallas, ort_ProgramacionActual)
     End Function
 
     ''' <summary>
@@ -85,21 +82,18 @@ Partial Public Class interfaces_servicio_reporte
     End Sub
 
     Private Function f_str_guardartiempos(ByVal p_int_reporte As Integer, ByVal p_int_ot As Integer) As String
-        Dim str_resultado As String
         Dim str_mensaje As String = ""
         ' Takes the first programming row for the report without any active filter.
         Dim dtt_ordenesProgramacion As DataTable = ort_programacion.f_dttort_programaciones("id_reportetecnico=" & p_int_reporte, , "top 1 id")
         Dim ort_ProgramacionActual As New ort_programacion(dtt_ordenesProgramacion.Rows(0)("id"), web.f_int_usuarioActual)
 
-        str_resultado = samm_logica.Reporte.f_str_guardarTiempos(ort_ProgramacionActual, _
+        Return samm_logica.Reporte.f_str_guardarTiempos(ort_ProgramacionActual, _
                                                                  f_dtt_GrillaATabla(), _
                                                                  CDate(txt_inicio.Text & " " & txt_horaInicio.Text), _
                                                                  web.f_int_usuarioActual, _
                                                                  web.f_str_empresaActual, _
                                                                  web.f_str_licencia(True), _
                                                                  False)
-
-        Return str_resultado
     End Function
 
     Public Function f_dtt_GrillaATabla() As DataTable
@@ -142,8 +136,8 @@ Partial Public Class interfaces_servicio_reporte
             ' for the first row and 11:30 for the second.
             dtt_tiempos.Rows(0).Item("hasta_h") = CDate(txt_inicio.Text & " " & txt_horaInicio.Text).AddHours(CDbl(dtt_tiempos.Rows(0).Item("cantidad")))
 
-            For Integer_contador As Integer = 1 To dtt_tiempos.Rows.Count - 1
-                dtt_tiempos.Rows(Integer_contador).Item("hasta_h") = CDate(dtt_tiempos.Rows(Integer_contador - 1).Item("hasta_h")).AddHours(CDbl(dtt_tiempos.Rows(Integer_contador).Item("cantidad")))
+            For int_fila As Integer = 1 To dtt_tiempos.Rows.Count - 1
+                dtt_tiempos.Rows(int_fila).Item("hasta_h") = CDate(dtt_tiempos.Rows(int_fila - 1).Item("hasta_h")).AddHours(CDbl(dtt_tiempos.Rows(int_fila).Item("cantidad")))
             Next
         End If
 
@@ -161,9 +155,7 @@ Partial Public Class interfaces_servicio_reporte
 
         ' Returns the parent equipment together with its direct children only. Deeper descendants
         ' are not included.
-        Dim dtt_componentes As DataTable = equ_equipo.f_dttequ_equipos("id_equipo=" & equ_equipoPadre.a_int_id & " or id=" & equ_equipoPadre.a_int_id, , "id,id_equipo as id_padre,equipo")
-
-        Return dtt_componentes
+        Return equ_equipo.f_dttequ_equipos("id_equipo=" & equ_equipoPadre.a_int_id & " or id=" & equ_equipoPadre.a_int_id, , "id,id_equipo as id_padre,equipo")
     End Function
 
     ''' <summary>
@@ -171,9 +163,8 @@ Partial Public Class interfaces_servicio_reporte
     ''' </summary>
     Private Sub s_cargarDrpestadoEQ(ByVal control As System.Web.UI.WebControls.DropDownList)
         Dim valores As DataTable
-        Dim text As String = "active = 1 "
 
-        valores = equ_estadoEquipo.f_dttequ_estadoEquipos(text, "", "", "")
+        valores = equ_estadoEquipo.f_dttequ_estadoEquipos("active = 1 ", "", "", "")
         control.DataSource = valores
         control.DataTextField = "estadoequipo"
         control.DataValueField = "id"
@@ -205,7 +196,7 @@ Partial Public Class interfaces_servicio_reporte
             Dim grd_atributosVariables As GridView = e.Item.FindControl("grd_atributosVariables")
             Dim lbl_nombreEquipo As Label = e.Item.FindControl("lbl_nombreEquipo")
 
-            Dim dtvDatos As DataRowView = CType(e.Item.DataItem(), Object)
+            Dim dtvDatos As DataRowView = CType(e.Item.DataItem, DataRowView)
 
             Dim dttDatosVariable As DataTable = f_dtt_ObtenerVariables(Convert.ToInt32(dtvDatos("ID")), Convert.ToString(dtvDatos("equipo")), e)
 
@@ -300,21 +291,17 @@ Partial Public Class interfaces_servicio_reporte
     End Sub
 
     Private Function f_dtt_ObtenerEstado(ByVal p_int_id_compo As Integer, ByVal p_str_equiponombre As String, ByVal e As System.Web.UI.WebControls.RepeaterItemEventArgs) As DataTable
-        Dim dtt_variables, dtt_variablesAgrupadas As DataTable
+        Dim dtt_variables As DataTable
         dtt_variables = samm_logica.Equipo.f_dtt_variablesAgrupadas(p_int_id_compo, web.f_str_empresaActual("cat_atributo"), web.f_int_usuarioActual(), 0, 0)
 
-        dtt_variablesAgrupadas = f_dtt_AgruparSeccion(dtt_variables)
-
-        Return dtt_variablesAgrupadas
+        Return f_dtt_AgruparSeccion(dtt_variables)
     End Function
 
     Private Function f_dtt_ObtenerVariables(ByVal p_int_id_compo As Integer, ByVal p_str_equiponombre As String, ByVal e As System.Web.UI.WebControls.RepeaterItemEventArgs) As DataTable
-        Dim dtt_variables, dtt_variablesAgrupadas As DataTable
+        Dim dtt_variables As DataTable
         dtt_variables = samm_logica.Equipo.f_dtt_variablesAgrupadas(p_int_id_compo, web.f_str_empresaActual("cat_atributo"), web.f_int_usuarioActual(), 0, 0)
 
-        dtt_variablesAgrupadas = f_dtt_AgruparSeccion(dtt_variables)
-
-        Return dtt_variablesAgrupadas
+        Return f_dtt_AgruparSeccion(dtt_variables)
     End Function
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -249,8 +249,8 @@ Partial Class interfaces_servicio_reporte
 
             ' This needs the equipment row to exist, because Rows(0) throws otherwise. Its catalog
             ' id must be one of the items just added, or setting SelectedValue throws.
-            Dim idEquipo As Integer = CInt(equ_equipo.f_dttequ_equipos("id=" & doc.a_int_id_equipo, "", "[id_catalogo.equipo]", f_str_empresaActual).Rows(0)(0))
-            drp_modelos.SelectedValue = idEquipo
+            Dim idCatalogoEquipo As Integer = CInt(equ_equipo.f_dttequ_equipos("id=" & doc.a_int_id_equipo, "", "[id_catalogo.equipo]", f_str_empresaActual).Rows(0)(0))
+            drp_modelos.SelectedValue = idCatalogoEquipo
         Else ' no tiene asignado equipo y se le a agrega entonces toma la "ot"
             lbl_modelos.Visible = True
             drp_modelos.Visible = True
@@ -259,17 +259,17 @@ Partial Class interfaces_servicio_reporte
 
     Public Sub s_cargar_datos_documentos()
         'documento
-        Dim dtt_catalogosSugeridos As DataTable
+        Dim dtt_tiposDocumentoSugeridos As DataTable
 
-        Dim dtt_ItemDocSugeridos As DataTable
+        Dim dtt_configSugeridos As DataTable
 
-        dtt_ItemDocSugeridos = gen_config.f_dttgen_configes("config = 'sugeridoReporteDinamico' AND modulo = 'ots' ", "", "valor", f_str_empresaActual)
+        dtt_configSugeridos = gen_config.f_dttgen_configes("config = 'sugeridoReporteDinamico' AND modulo = 'ots' ", "", "valor", f_str_empresaActual)
 
         ' The 'sugeridoReporteDinamico' config row must exist. Its valor is a comma-separated id
         ' list placed inside IN (...), and an empty valor yields invalid SQL.
-        dtt_catalogosSugeridos = doc_tipoDocumento.f_dttdoc_tipoDocumentos("active = 1 AND id in (" & dtt_ItemDocSugeridos.Rows(0)("valor") & ") ", "", "id,tipoDocumento", f_str_empresaActual)
-        If dtt_catalogosSugeridos.Rows.Count > 0 Then
-            drp_documento.DataSource = dtt_catalogosSugeridos
+        dtt_tiposDocumentoSugeridos = doc_tipoDocumento.f_dttdoc_tipoDocumentos("active = 1 AND id in (" & dtt_configSugeridos.Rows(0)("valor") & ") ", "", "id,tipoDocumento", f_str_empresaActual)
+        If dtt_tiposDocumentoSugeridos.Rows.Count > 0 Then
+            drp_documento.DataSource = dtt_tiposDocumentoSugeridos
             drp_documento.DataTextField = "tipoDocumento"
             drp_documento.DataValueField = "id"
             drp_documento.DataBind()
