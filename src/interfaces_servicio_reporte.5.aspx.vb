@@ -7,7 +7,7 @@ Partial Class interfaces_servicio_reporte
     Inherits FormularioASPX
 
     Private Function f_str_guardarHorometro(p_int_reporte As Integer, p_int_ot As Integer) As String
-        Dim l_str_sql As String = ""
+        Dim l_str_resultado As String = ""
         Dim l_obj_ot As doc_documento_ot = New doc_documento_ot(CInt(Request.QueryString("idot")), -1)
 
         If l_obj_ot.a_int_id_equipo > 0 Then
@@ -30,11 +30,11 @@ Partial Class interfaces_servicio_reporte
 
                 l_obj_equipo.a_dbl_horometroActual = CDbl(txt_horometro.Text)
                 l_obj_equipo.a_dat_ultimaLectura_fh = CDate(txt_inicio.Text + " " + txt_horaInicio.Text)
-                l_str_sql += Equipo.f_str_regMovimiento(l_obj_trazabilidad, l_obj_equipo, CStr(f_int_usuarioActual()), f_str_empresaActual())
+                l_str_resultado += Equipo.f_str_regMovimiento(l_obj_trazabilidad, l_obj_equipo, CStr(f_int_usuarioActual()), f_str_empresaActual())
             End If
         End If
 
-        Return l_str_sql
+        Return l_str_resultado
     End Function
 
     Public Sub s_enlazarDesdeProgramacion(p_int_idProgramacion As Integer)
@@ -258,11 +258,11 @@ Partial Class interfaces_servicio_reporte
         End If
 
         If txt_compromisos.Visible = False Then
-            ScriptManager.RegisterStartupScript(Me.Page, Me.Page.GetType(), "Texto descripciÃ³n compromisos", "$('#div_defectoCom').css('display','none');", True)
+            ScriptManager.RegisterStartupScript(Me.Page, Me.Page.GetType(), "Texto descripción compromisos", "$('#div_defectoCom').css('display','none');", True)
         End If
 
         If txt_recomendaciones.Visible = False Then
-            ScriptManager.RegisterStartupScript(Me.Page, Me.Page.GetType(), "Texto descripciÃ³n recomencaciones", "$('#div_defectoRec').css('display','none');", True)
+            ScriptManager.RegisterStartupScript(Me.Page, Me.Page.GetType(), "Texto descripción recomencaciones", "$('#div_defectoRec').css('display','none');", True)
         End If
 
         Dim l_str_url As String = System.Web.HttpContext.Current.Request.Url.AbsolutePath
@@ -276,9 +276,7 @@ Partial Class interfaces_servicio_reporte
 
         If l_arr_grupo.Length > 1 Then
             chb_grupo.Checked = CBool(l_arr_grupo(0))
-            Dim l_str_codigoRte As String = ""
-
-            l_str_codigoRte = seleccionarGrupoUsuario()
+            seleccionarGrupoUsuario()
         End If
     End Sub
 
@@ -297,7 +295,7 @@ Partial Class interfaces_servicio_reporte
     End Sub
 
     Private Sub s_cargarSubCat()
-        Dim l_dtt_subCat As DataTable = cat_subtipoCatalogo.f_dttcat_subtipoCatalogos("active = 1 and id_tipoCatalogo=" + CStr(6), "", "", "")
+        Dim l_dtt_subCat As DataTable = cat_subtipoCatalogo.f_dttcat_subtipoCatalogos("active = 1 and id_tipoCatalogo=6", "", "", "")
 
         Me.drp_subCat.DataSource = l_dtt_subCat
         Me.drp_subCat.DataTextField = "subtipoCatalogo"
@@ -334,7 +332,7 @@ Partial Class interfaces_servicio_reporte
     Private Function f_str_crearGasto(p_int_reporte As Integer, p_int_ot As Integer) As String
         Dim l_obj_gasto As gas_gasto = New gas_gasto(f_int_usuarioActual)
         Dim l_obj_reporte As ort_reporteTecnico = New ort_reporteTecnico(p_int_reporte, f_int_usuarioActual)
-        Dim l_str_sql As String = ""
+        Dim l_str_resultado As String = ""
         Dim l_dtt_doc As DataTable
 
         l_obj_gasto.a_dat_fecha_ff = Now
@@ -346,12 +344,12 @@ Partial Class interfaces_servicio_reporte
         l_dtt_doc = doc_documento.f_dttdoc_documentos("active = 1 and id=" & CInt(Me.Request.QueryString("idot")), "", "", f_str_empresaActual())
         l_obj_gasto.a_str_gasto = l_dtt_doc.Rows(0)("prefijo") & "-" & l_dtt_doc.Rows(0)("documento_numero")
 
-        l_str_sql += l_obj_gasto.f_strInsertar(f_str_licencia(True), f_str_empresaActual("gas_gasto"), Nothing)
+        l_str_resultado += l_obj_gasto.f_strInsertar(f_str_licencia(True), f_str_empresaActual("gas_gasto"), Nothing)
         l_obj_reporte.a_int_id_gasto = l_obj_gasto.a_int_id
-        l_str_sql += l_obj_reporte.f_strActualizar(Nothing)
-        l_str_sql += f_str_guardarDetalleGasto(l_obj_gasto.a_int_id, p_int_ot)
+        l_str_resultado += l_obj_reporte.f_strActualizar(Nothing)
+        l_str_resultado += f_str_guardarDetalleGasto(l_obj_gasto.a_int_id, p_int_ot)
 
-        Return l_str_sql
+        Return l_str_resultado
     End Function
 
     Private Function f_int_siguenteGasto(p_str_eid As String) As Integer
@@ -364,7 +362,7 @@ Partial Class interfaces_servicio_reporte
     End Function
 
     Private Function f_str_guardarDetalleGasto(p_int_gasto As Integer, p_int_ot As Integer) As String
-        Dim l_str_sql As String = ""
+        Dim l_str_resultado As String = ""
         Dim l_obj_detGasto As gas_detalleGasto
         Dim l_obj_detalle As gas_documento_ot_detalleGasto
 
@@ -393,13 +391,13 @@ Partial Class interfaces_servicio_reporte
 
             l_obj_detGasto.a_str_detalleGasto = l_txt_descripcion.Text
 
-            l_str_sql += l_obj_detGasto.f_strInsertar(f_str_licencia(True), f_str_empresaActual(), Nothing)
+            l_str_resultado += l_obj_detGasto.f_strInsertar(f_str_licencia(True), f_str_empresaActual(), Nothing)
             l_obj_detalle.a_int_id_documento_ot = p_int_ot
             l_obj_detalle.a_int_id_detalleGasto = l_obj_detGasto.a_int_id
-            l_str_sql += l_obj_detalle.f_strInsertar(f_str_licencia(True), f_str_empresaActual(), Nothing)
+            l_str_resultado += l_obj_detalle.f_strInsertar(f_str_licencia(True), f_str_empresaActual(), Nothing)
         Next
 
-        Return l_str_sql
+        Return l_str_resultado
     End Function
 
     Private Sub s_cargarFalla()

@@ -14,7 +14,7 @@ Partial Public Class interfaces_servicio_reporte
             Dim txt_hora As TextBox = CType(e.Row.FindControl("txt_hora"), TextBox)
             Dim txt_descList As TextBox = CType(e.Row.FindControl("txtDescList"), TextBox)
             Dim drp_lista As DropDownList = CType(e.Row.FindControl("drp_valor"), DropDownList)
-            Dim drp_checkBox As CheckBoxList = CType(e.Row.FindControl("chb_valor"), CheckBoxList)
+            Dim cbl_lista As CheckBoxList = CType(e.Row.FindControl("chb_valor"), CheckBoxList)
             Dim rev_numerico As RegularExpressionValidator = CType(e.Row.FindControl("rev_numerico"), RegularExpressionValidator)
             Dim rfv_text As RequiredFieldValidator = CType(e.Row.FindControl("rfv_texto"), RequiredFieldValidator)
             Dim rfv_list As RequiredFieldValidator = CType(e.Row.FindControl("rfv_lista"), RequiredFieldValidator)
@@ -35,7 +35,7 @@ Partial Public Class interfaces_servicio_reporte
                 txt_descList.Visible = False
                 txt_valor.Visible = False
                 drp_lista.Visible = False
-                drp_checkBox.Visible = False
+                cbl_lista.Visible = False
                 txt_hora.Visible = False
                 rfv_text.Enabled = False
                 rfv_list.Enabled = False
@@ -50,7 +50,7 @@ Partial Public Class interfaces_servicio_reporte
                         txt_valor.CssClass = "form_datetime form-control"
                         txt_hora.CssClass = "form-control grid time"
                         drp_lista.Visible = False
-                        drp_checkBox.Visible = False
+                        cbl_lista.Visible = False
                         txt_descList.Visible = False
                         txt_valor.Style("width") = "20%"
                         ' The stored value holds the date and the time separated by one space. The
@@ -78,7 +78,7 @@ Partial Public Class interfaces_servicio_reporte
                         ' and 1 otherwise, so every row gets the same flag.
                         s_bindControl(CType(e.Row.DataItem, DataRowView).Row.Item("id_atributo"), drp_lista, CType(e.Row.DataItem, DataRowView).Row.Item("pruebaCheckList_atributo"), IIf(CType(e.Row.DataItem, DataRowView).Row.Table.Select("id>0").Length = 0, 0, 1), CType(e.Row.DataItem, DataRowView).Row.Item("id_opcionatributo"))
                         drp_lista.CssClass = "form-control"
-                        drp_checkBox.Visible = False
+                        cbl_lista.Visible = False
                         txt_valor.Visible = False
                         txt_descList.Visible = True
                         txt_descList.Text = CType(e.Row.DataItem, DataRowView).Row.Item("valor")
@@ -104,8 +104,8 @@ Partial Public Class interfaces_servicio_reporte
                     Case 5 '''muestra la lista de checkbox desde base de datos ''''
                         rev_numerico.Enabled = False
                         txt_descList.Attributes.Add("placeholder", f_str_textoDesdeArchivoRecurso("res_etiquetas_doc", "ph_detalle"))
-                        drp_checkBox.CssClass = "text-primary"
-                        s_bindControl(CType(e.Row.DataItem, DataRowView).Row.Item("id_atributo"), drp_checkBox, CType(e.Row.DataItem, DataRowView).Row.Item("valordefecto"), IIf(CType(e.Row.DataItem, DataRowView).Row.Table.Select("id>0").Length = 0, 0, 1), CType(e.Row.DataItem, DataRowView).Row.Item("valor"))
+                        cbl_lista.CssClass = "text-primary"
+                        s_bindControl(CType(e.Row.DataItem, DataRowView).Row.Item("id_atributo"), cbl_lista, CType(e.Row.DataItem, DataRowView).Row.Item("valordefecto"), IIf(CType(e.Row.DataItem, DataRowView).Row.Table.Select("id>0").Length = 0, 0, 1), CType(e.Row.DataItem, DataRowView).Row.Item("valor"))
                         drp_lista.Visible = False
                         txt_valor.Visible = False
                         txt_descList.Visible = False
@@ -118,7 +118,7 @@ Partial Public Class interfaces_servicio_reporte
                         If rfv_text.Enabled Then
                             ' The client-side check runs on every click, and only for required
                             ' checkbox lists.
-                            drp_checkBox.Attributes.Add("onClick", "ValidateModuleList('" & drp_checkBox.ClientID & "', " & rfv_text.ClientID & ");")
+                            cbl_lista.Attributes.Add("onClick", "ValidateModuleList('" & cbl_lista.ClientID & "', " & rfv_text.ClientID & ");")
                         End If
 
                         txt_hora.Visible = False
@@ -127,7 +127,7 @@ Partial Public Class interfaces_servicio_reporte
                         txt_descList.Attributes.Add("placeholder", f_str_textoDesdeArchivoRecurso("res_etiquetas_doc", "ph_detalle"))
                         txt_valor.CssClass = "form-control valinumero"
                         drp_lista.Visible = False
-                        drp_checkBox.Visible = False
+                        cbl_lista.Visible = False
                         txt_descList.Visible = False
                         txt_valor.Style("width") = "20%"
                         txt_valor.Style("text-align") = "center"
@@ -152,7 +152,7 @@ Partial Public Class interfaces_servicio_reporte
                         txt_valor.CssClass = "form-control"
                         txt_valor.Text = CType(e.Row.DataItem, DataRowView).Row.Item("valor")
                         drp_lista.Visible = False
-                        drp_checkBox.Visible = False
+                        cbl_lista.Visible = False
                         txt_descList.Style("width") = "40%"
                         txt_descList.Style("text-align") = "center"
                         txt_valor.Style("width") = "40%"
@@ -165,7 +165,7 @@ Partial Public Class interfaces_servicio_reporte
                         txt_valor.Text = CType(e.Row.DataItem, DataRowView).Row.Item("valor")
                         txt_valor.CssClass = "form-control"
                         drp_lista.Visible = False
-                        drp_checkBox.Visible = False
+                        cbl_lista.Visible = False
                         txt_descList.Style("width") = "80%"
                         txt_valor.Style("width") = "80%"
                         txt_descList.Visible = False
@@ -175,7 +175,7 @@ Partial Public Class interfaces_servicio_reporte
                         rev_numerico.Enabled = False
                         rev_numerico.Visible = False
                         drp_lista.Visible = False
-                        drp_checkBox.Visible = False
+                        cbl_lista.Visible = False
                         txt_hora.Visible = False
                         txt_descList.Visible = False
                         txt_valor.Visible = False
@@ -431,9 +431,9 @@ Partial Public Class interfaces_servicio_reporte
     ''' <summary>
     ''' Each checked reminder with non-empty text adds one comment to the document, with the
     ''' reminder and original dates set to now. A checked box with empty text adds nothing and
-    ''' leaves t_str unchanged.
+    ''' leaves p_str_resultado unchanged.
     ''' </summary>
-    Public Sub s_crearRecordatorio(ByVal p_int_idOT As Integer, ByRef t_str As String)
+    Public Sub s_crearRecordatorio(ByVal p_int_idOT As Integer, ByRef p_str_resultado As String)
 
         If chb_recordarCompromiso.Checked Then
             If txt_compromisos.Text <> "" Then
@@ -446,7 +446,7 @@ Partial Public Class interfaces_servicio_reporte
                     .a_int_id_usuarioOriginal = f_int_usuarioActual()
                     .a_int_id_usuario = f_int_usuarioActual
                     .a_str_comentario = txt_compromisos.Text
-                    t_str = .f_strInsertar(f_str_licencia(True), f_str_empresaActual("doc_documentoComentario"), Nothing)
+                    p_str_resultado = .f_strInsertar(f_str_licencia(True), f_str_empresaActual("doc_documentoComentario"), Nothing)
 
                 End With
             End If
@@ -463,8 +463,8 @@ Partial Public Class interfaces_servicio_reporte
                     .a_int_id_usuario = f_int_usuarioActual
                     .a_str_comentario = txt_recomendaciones.Text
                     ' When both boxes are checked, this result overwrites the one from the
-                    ' commitments insert, so t_str holds only the last one.
-                    t_str = .f_strInsertar(f_str_licencia(True), f_str_empresaActual("doc_documentoComentario"), Nothing)
+                    ' commitments insert, so p_str_resultado holds only the last one.
+                    p_str_resultado = .f_strInsertar(f_str_licencia(True), f_str_empresaActual("doc_documentoComentario"), Nothing)
 
                 End With
             End If
@@ -481,8 +481,8 @@ Partial Public Class interfaces_servicio_reporte
         ' subcategory.
         If drp_subCat.SelectedValue <> "0" Then
 
-            Dim p_int_arg1 As Integer = CType(drp_subCat.SelectedValue, Integer)
-            p_str_filtro = "and cat_catalogo_otro_id_subTipoCatalogo = " & p_int_arg1 & ""
+            Dim p_int_idSubCat As Integer = CType(drp_subCat.SelectedValue, Integer)
+            p_str_filtro = "and cat_catalogo_otro_id_subTipoCatalogo = " & p_int_idSubCat & ""
             s_cargarGastos(p_str_filtro)
 
 

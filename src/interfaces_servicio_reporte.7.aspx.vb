@@ -135,10 +135,10 @@ Partial Class interfaces_servicio_reporte
             ' fixed start value, and a time recalculation.
             If m_dtr_row.Length = 0 Then
                 a_dtt_actividades.Rows.Add(a_dtt_actividades.NewRow)
-                a_dtt_actividades.Rows(a_dtt_actividades.Rows.Count - 1)("actividad") = m_str_arr(2).ToString
+                a_dtt_actividades.Rows(a_dtt_actividades.Rows.Count - 1)("actividad") = m_str_arr(2)
                 a_dtt_actividades.Rows(a_dtt_actividades.Rows.Count - 1)("id") = m_str_arr(0)
                 a_dtt_actividades.Rows(a_dtt_actividades.Rows.Count - 1)("duracion") = 1
-                a_dtt_actividades.Rows(a_dtt_actividades.Rows.Count - 1)("inicio") = New DateTime(599266080000000000)
+                a_dtt_actividades.Rows(a_dtt_actividades.Rows.Count - 1)("inicio") = New DateTime(1900, 1, 1)
                 s_ajustarTiempos("actualizar")
             End If
 
@@ -158,9 +158,9 @@ Partial Class interfaces_servicio_reporte
             ' once a document type is chosen.
             If drp_documento.SelectedIndex > 0 Then
                 msg_errorSug.Visible = False
-                Dim m_str_actividad As String = hCatalogo.Text
+                Dim m_str_catalogo As String = hCatalogo.Text
 
-                Dim m_str_arr As String() = m_str_actividad.Split("|")
+                Dim m_str_arr As String() = m_str_catalogo.Split("|")
                 Dim m_dtr_row As Data.DataRow() = Nothing
                 'validar que la tabla no sea nothing
                 'en cuyo caso inicializa
@@ -181,7 +181,7 @@ Partial Class interfaces_servicio_reporte
                     ' The document type value must be an integer. Its enum name, upper-cased, is
                     ' stored as the display name.
                     a_dtt_catalogoSug.Rows(a_dtt_catalogoSug.Rows.Count - 1)("nombreDocumento") = CType(CInt(drp_documento.SelectedValue), enu_tipoDocumento).ToString().ToUpper()
-                    a_dtt_catalogoSug.Rows(a_dtt_catalogoSug.Rows.Count - 1)("catalogo") = m_str_arr(2).ToString
+                    a_dtt_catalogoSug.Rows(a_dtt_catalogoSug.Rows.Count - 1)("catalogo") = m_str_arr(2)
                     a_dtt_catalogoSug.Rows(a_dtt_catalogoSug.Rows.Count - 1)("id") = m_str_arr(0)
                     a_dtt_catalogoSug.Rows(a_dtt_catalogoSug.Rows.Count - 1)("cantidad") = 1
                 End If
@@ -240,9 +240,9 @@ Partial Class interfaces_servicio_reporte
             If CInt(Request.QueryString("idot")) > 0 Then
                 m_dtt_actividades = cat_catalogo_actividad.f_dtt_ejecutar_actividadesReporteUnificado(CInt(Request.QueryString("idot")), f_str_empresaActual, f_int_usuarioActual, "_actividadesReporteUnificado")
                 If m_dtt_actividades.Columns.Contains("Exception") Then
-                    Dim intResultado As String = CStr(m_dtt_actividades.Rows(0).Item(0))
+                    Dim m_str_error As String = CStr(m_dtt_actividades.Rows(0).Item(0))
                     msg_Error.Visible = True
-                    msg_Error.InnerHtml = "<li>" & intResultado & "</li><br />"
+                    msg_Error.InnerHtml = "<li>" & m_str_error & "</li><br />"
 
                     ' The data layer reports failure as a table with an Exception column and the
                     ' message in the first cell. The form then forces show-all and disables it so
@@ -281,9 +281,9 @@ Partial Class interfaces_servicio_reporte
             If CInt(Request.QueryString("idot")) > 0 Then
                 m_dtt_actividades = cat_catalogo_actividad.f_dtt_ejecutar_actividadesReporteUnificado(CInt(Request.QueryString("idot")), f_str_empresaActual, f_int_usuarioActual, "_actividadesReporteUnificado")
                 If m_dtt_actividades.Columns.Contains("Exception") Then
-                    Dim intResultado As String = CStr(m_dtt_actividades.Rows(0).Item(0))
+                    Dim m_str_error As String = CStr(m_dtt_actividades.Rows(0).Item(0))
                     msg_Error.Visible = True
-                    msg_Error.InnerHtml = "<li>" & intResultado & "</li><br />"
+                    msg_Error.InnerHtml = "<li>" & m_str_error & "</li><br />"
                 Else
                     m_dtt_actividades.TableName = "actividadesReporteUnificado"
                     a_dtt_tiempos = m_dtt_actividades
@@ -299,18 +299,18 @@ Partial Class interfaces_servicio_reporte
     Sub validarTiempoProgramacion()
 
         ' If no schedule matches the id, the form is left unchanged.
-        Dim m_dtt_dttProgramacion As DataTable = ort_programacion.f_dtt_infoProgramaciones("id =" & CInt(Request.QueryString("idProgramacion")), f_str_empresaActual)
-        If m_dtt_dttProgramacion.Rows.Count > 0 Then
+        Dim m_dtt_programacion As DataTable = ort_programacion.f_dtt_infoProgramaciones("id =" & CInt(Request.QueryString("idProgramacion")), f_str_empresaActual)
+        If m_dtt_programacion.Rows.Count > 0 Then
 
             ' Start and end date and time are split into short date and short time in the current
             ' culture, the same format the date fields use.
-            txt_inicio.Text = FormatDateTime(CDate(m_dtt_dttProgramacion.Rows(0)("desde_fh")), DateFormat.ShortDate)
-            txt_fin.Text = FormatDateTime(CDate(m_dtt_dttProgramacion.Rows(0)("hasta_fh")), DateFormat.ShortDate)
+            txt_inicio.Text = FormatDateTime(CDate(m_dtt_programacion.Rows(0)("desde_fh")), DateFormat.ShortDate)
+            txt_fin.Text = FormatDateTime(CDate(m_dtt_programacion.Rows(0)("hasta_fh")), DateFormat.ShortDate)
 
-            txt_horaInicio.Text = FormatDateTime(CDate(m_dtt_dttProgramacion.Rows(0)("desde_fh")), DateFormat.ShortTime)
-            txt_horaFin.Text = FormatDateTime(CDate(m_dtt_dttProgramacion.Rows(0)("hasta_fh")), DateFormat.ShortTime)
+            txt_horaInicio.Text = FormatDateTime(CDate(m_dtt_programacion.Rows(0)("desde_fh")), DateFormat.ShortTime)
+            txt_horaFin.Text = FormatDateTime(CDate(m_dtt_programacion.Rows(0)("hasta_fh")), DateFormat.ShortTime)
 
-            txt_trabajos.Text = m_dtt_dttProgramacion.Rows(0)("programacion") & " " & m_dtt_dttProgramacion.Rows(0)("comentario")
+            txt_trabajos.Text = m_dtt_programacion.Rows(0)("programacion") & " " & m_dtt_programacion.Rows(0)("comentario")
 
             ' Activities are loaded before technicians. The checklist section is always hidden for
             ' a schedule.
@@ -390,10 +390,10 @@ Partial Class interfaces_servicio_reporte
                     lbl_tiemposMsg.Visible = False
                     grd_actividadesReportes.Visible = True
                     a_dtt_tiempos.Columns.Add("tiempoEstado", GetType(Double))
-                    Dim dtrPasadas12 As DataRow
+                    Dim dtrTiempo As DataRow
                     ' Every row, headers included, carries the subtype's auxiliary-quantity flag.
-                    For Each dtrPasadas12 In a_dtt_tiempos.Rows
-                        dtrPasadas12.Item("tiempoEstado") = mdoc_sub.a_bol_cantidadAuxiliar
+                    For Each dtrTiempo In a_dtt_tiempos.Rows
+                        dtrTiempo.Item("tiempoEstado") = mdoc_sub.a_bol_cantidadAuxiliar
                     Next
                     grd_actividadesReportes.DataSource = a_dtt_tiempos
                     grd_actividadesReportes.DataBind()
@@ -403,9 +403,9 @@ Partial Class interfaces_servicio_reporte
 
                     txt_actividades.Visible = False
 
-                    Dim dtrCategorias12 As DataRow
+                    Dim dtrCategoria As DataRow
 
-                    For Each dtrCategorias12 In dtv_tmp.ToTable(True, "categoria").Rows
+                    For Each dtrCategoria In dtv_tmp.ToTable(True, "categoria").Rows
 
                         Dim gvr As GridViewRow
                         Dim chb_tmp As CheckBox
@@ -421,7 +421,7 @@ Partial Class interfaces_servicio_reporte
                             lbl_valor = gvr.FindControl("lbl_valor")
                             txt_tiempo = gvr.FindControl("txt_tiempo")
 
-                            If dtrCategorias12.Item("categoria") = lbl_valor.Text Then
+                            If dtrCategoria.Item("categoria") = lbl_valor.Text Then
                                 chb_tmp.Enabled = False
                                 chb_tmp.Attributes.Add("style", "font-weight: bold; color:#28679d; font-size:12px;")
                                 txt_tiempo.Visible = False
@@ -455,18 +455,18 @@ Partial Class interfaces_servicio_reporte
             Else
                 If a_dtt_tiempos.Rows.Count <= a_int_cantidadReg Then
                     a_dtt_tiempos.Columns.Add("tiempoEstado", GetType(Double))
-                    Dim dtrPasadas1 As DataRow
-                    For Each dtrPasadas1 In a_dtt_tiempos.Rows
-                        dtrPasadas1.Item("tiempoEstado") = mdoc_sub.a_bol_cantidadAuxiliar
+                    Dim dtrTiempo As DataRow
+                    For Each dtrTiempo In a_dtt_tiempos.Rows
+                        dtrTiempo.Item("tiempoEstado") = mdoc_sub.a_bol_cantidadAuxiliar
                     Next
                     grd_actividadesReportes.DataSource = a_dtt_tiempos
                     grd_actividadesReportes.DataBind()
                     grd_actividadesReportes.Visible = True
 
-                    Dim gvr16 As GridViewRow
+                    Dim gvr As GridViewRow
                     Dim m_txt_tiempo As TextBox
-                    For Each gvr16 In grd_actividadesReportes.Rows
-                        m_txt_tiempo = gvr16.FindControl("txt_tiempo")
+                    For Each gvr In grd_actividadesReportes.Rows
+                        m_txt_tiempo = gvr.FindControl("txt_tiempo")
                         ' Time boxes accept only numeric keys, using the current culture's decimal
                         ' separator.
                         m_txt_tiempo.Attributes("onkeypress") = "javascript:return pulsaNumero(event,this.id,false,false,'" & CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & "');"
@@ -551,16 +551,16 @@ Partial Class interfaces_servicio_reporte
 
                     'validar campos
                     a_dtt_tiempos.Columns.Add("tiempoEstado", GetType(Double))
-                    Dim dtrPasadas13 As DataRow
-                    For Each dtrPasadas13 In a_dtt_tiempos.Rows
-                        dtrPasadas13.Item("tiempoEstado") = mdoc_sub.a_bol_cantidadAuxiliar
+                    Dim dtrTiempo As DataRow
+                    For Each dtrTiempo In a_dtt_tiempos.Rows
+                        dtrTiempo.Item("tiempoEstado") = mdoc_sub.a_bol_cantidadAuxiliar
                     Next
                     grd_actividadesReportes.DataSource = a_dtt_tiempos
                     grd_actividadesReportes.DataBind()
                     grd_actividadesReportes.Visible = True
-                    Dim dtrCategorias13 As DataRow
+                    Dim dtrCategoria As DataRow
 
-                    For Each dtrCategorias13 In dtv_tmp.ToTable(True, "categoria").Rows
+                    For Each dtrCategoria In dtv_tmp.ToTable(True, "categoria").Rows
 
                         Dim gvr As GridViewRow
                         Dim chb_tmp As CheckBox
@@ -573,7 +573,7 @@ Partial Class interfaces_servicio_reporte
                             lbl_valor = gvr.FindControl("lbl_valor")
                             txt_tiempo = gvr.FindControl("txt_tiempo")
 
-                            If dtrCategorias13.Item("categoria") = lbl_valor.Text Then
+                            If dtrCategoria.Item("categoria") = lbl_valor.Text Then
                                 chb_tmp.Enabled = False
                                 chb_tmp.Attributes.Add("style", "font-weight: bold; color:#28679d; font-size:12px;")
                                 txt_tiempo.Enabled = False

@@ -119,8 +119,8 @@ Partial Public Class interfaces_servicio_reporte
             ' unchecked ones are removed.
             For Each x_cbl_item As ListItem In cbl_catalogos.Items
                 If x_cbl_item.Selected Then
-                    Dim l_dtr_eliminarItem As DataRow() = a_dtt_catalogoSug.Select("id='" & x_cbl_item.Value & "'")
-                    If l_dtr_eliminarItem.Length = 0 Then
+                    Dim l_dtr_existentes As DataRow() = a_dtt_catalogoSug.Select("id='" & x_cbl_item.Value & "'")
+                    If l_dtr_existentes.Length = 0 Then
                         a_dtt_catalogoSug.Rows.Add(a_dtt_catalogoSug.NewRow)
                         a_dtt_catalogoSug.Rows(a_dtt_catalogoSug.Rows.Count - 1)("tipoDocumento") = drp_documento.SelectedValue
                         ' The document value must parse as an integer; the stored name is the
@@ -131,8 +131,8 @@ Partial Public Class interfaces_servicio_reporte
                         a_dtt_catalogoSug.Rows(a_dtt_catalogoSug.Rows.Count - 1)("cantidad") = 1
                     End If
                 Else
-                    Dim l_dtr_actividades As DataRow() = a_dtt_catalogoSug.Select("id='" & x_cbl_item.Value & "'")
-                    If l_dtr_actividades.Length > 0 Then
+                    Dim l_dtr_existentes As DataRow() = a_dtt_catalogoSug.Select("id='" & x_cbl_item.Value & "'")
+                    If l_dtr_existentes.Length > 0 Then
                         a_dtt_catalogoSug.Rows.Remove(a_dtt_catalogoSug.Select("id='" & x_cbl_item.Value & "'")(0))
                     End If
                 End If
@@ -279,16 +279,16 @@ Partial Public Class interfaces_servicio_reporte
         End If
     End Sub
     Protected Sub chb_grupo_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chb_grupo.CheckedChanged
-        Dim l_txt_id As String = ""
+        Dim l_str_valorPref As String = ""
         'metodo que se encarga de cargar los técnicos para las interfaces
-        l_txt_id = seleccionarGrupoUsuario()
+        l_str_valorPref = seleccionarGrupoUsuario()
         ' Preference key is the enum name, "_" and the page file name up to its first dot, e.g.
         ' "/app/interfaces_servicio_reporte.aspx" gives
         ' "grupoUsuario_interfaces_servicio_reporte".
         Dim l_arr_url() As String = HttpContext.Current.Request.Url.AbsolutePath.Split("/")
         Dim l_arr_pagina() As String = l_arr_url(l_arr_url.Length - 1).Split(".")
-        Dim l_txt_nombrePagina As String = CType(enu_preferencias.grupoUsuario, enu_preferencias).ToString & "_" & l_arr_pagina(0)
-        web.s_guardarPreferencia(l_txt_nombrePagina, l_txt_id)
+        Dim l_str_keyPref As String = enu_preferencias.grupoUsuario.ToString & "_" & l_arr_pagina(0)
+        web.s_guardarPreferencia(l_str_keyPref, l_str_valorPref)
         ' Drops the cached preferences so the next read picks up the value just saved.
         Page.Session("preferencias") = Nothing
     End Sub
@@ -296,16 +296,16 @@ Partial Public Class interfaces_servicio_reporte
     ''' Función que se encarga de cargar los tenicos que seran asignados en la programacion del servicio
     ''' </summary>
     Function seleccionarGrupoUsuario() As String
-        Dim l_txt_id As String = ""
+        Dim l_str_valorPref As String = ""
         If chb_grupo.Checked Then
             ' The saved value is the checkbox state followed by a comma, "True," or "False,".
-            l_txt_id = chb_grupo.Checked.ToString & ","
+            l_str_valorPref = chb_grupo.Checked.ToString & ","
             Dim l_obj_usuario As New samm_datos.seg_usuario(web.f_int_usuarioActual, web.f_str_empresaActual)
-            Dim l_dtt_historial As DataTable = samm_datos.seg_usuario.f_dttseg_usuarios(" id_grupo =" & l_obj_usuario.a_int_id_grupo, "", "", web.f_str_empresaActual)
+            Dim l_dtt_usuariosGrupo As DataTable = samm_datos.seg_usuario.f_dttseg_usuarios(" id_grupo =" & l_obj_usuario.a_int_id_grupo, "", "", web.f_str_empresaActual)
 
             ' If the user's group has no members, the list falls back to every enabled technician,
             ' as if the box were unchecked.
-            If l_dtt_historial.Rows.Count > 0 Then
+            If l_dtt_usuariosGrupo.Rows.Count > 0 Then
                 Dim l_str_condicion As String = "habilitado=1 and seg_cargo_estecnico=1"
                 ' Providers only see technicians linked as contacts of their own authenticated
                 ' third party.
@@ -313,7 +313,7 @@ Partial Public Class interfaces_servicio_reporte
                     l_str_condicion = l_str_condicion & " and id in (select distinct id_usuario from view_ter_contacto where id_tercero=" & web.f_int_proveedorAutenticado & ")"
                 End If
                 ' Limits the list to users sharing the current user's group.
-                l_str_condicion = l_str_condicion & " and id in (" & Miscelanea.f_str_campoToComas(l_dtt_historial, "id", ",") & ")"
+                l_str_condicion = l_str_condicion & " and id in (" & Miscelanea.f_str_campoToComas(l_dtt_usuariosGrupo, "id", ",") & ")"
                 ' The value joins login and id as "usuario|id", so both travel in the selected
                 ' value; "0" at index 0 means nothing chosen.
                 Dim l_dtt_usuarios As DataTable = samm_datos.seg_usuario.f_dttseg_usuarios(l_str_condicion, "", "  usuario+'|'+ cast(id as varchar(max)) as usuario,id,nombre", "")
@@ -345,9 +345,9 @@ Partial Public Class interfaces_servicio_reporte
             drp_tecnicos.DataValueField = "usuario"
             drp_tecnicos.DataBind()
             drp_tecnicos.Items.Insert(0, New System.Web.UI.WebControls.ListItem("-Seleccione-", "0"))
-            l_txt_id = chb_grupo.Checked.ToString & ","
+            l_str_valorPref = chb_grupo.Checked.ToString & ","
         End If
-        Return l_txt_id
+        Return l_str_valorPref
     End Function
     Protected Sub chb_seleccionar(ByVal sender As Object, ByVal e As System.EventArgs)
     End Sub
