@@ -1,5 +1,5 @@
 <%@ Page Language="C#" Inherits="samm_web.interfaces_servicio_reporte" AutoEventWireup="false" ValidateRequest="false" %>
-<%-- Vista del reporte de servicio. Los controles y sus ID siguen reporte.aspx.designer.vb; los textos los pone el código. --%>
+<%-- Vista del reporte de servicio. Los controles y sus ID siguen servicio_reporte.aspx.designer.vb; los textos los pone el código. --%>
 <!DOCTYPE html>
 <html>
 <head id="Head1" runat="server">

@@ -1,4 +1,0 @@
-Partial Public Class interfaces_servicio_reporte
-    Inherits FormularioASPX
-
-End Class
