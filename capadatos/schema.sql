@@ -2,8 +2,8 @@
 -- columns named <table>_<column>) and the settings rows the page reads.
 -- Subtype tables share the id of their parent row: [doc_documento.ot].id = doc_documento.id,
 -- [cat_catalogo.actividad|equipo|otro].id = cat_catalogo.id.
--- Only id and active are NOT NULL: a view column that a LEFT JOIN takes from a NOT NULL column makes
--- DataTable.Load fail on Mono when the join finds no row.
+-- Only id and active are NOT NULL: columnas.f_dtt_columnas reports a NOT NULL column without a default
+-- as mandatory, and the page asks for such a column (ort_reporteTecnico.diagnostico) before it saves.
 
 -- doc_ --------------------------------------------------------------------------------------------
 CREATE TABLE [doc_documento] (id INTEGER PRIMARY KEY AUTOINCREMENT, eid TEXT, active BIT NOT NULL DEFAULT 1,

@@ -74,17 +74,17 @@ Public Class LogicaPruebas
 
         l_obj.a_int_id_usuario = 501
         l_obj.a_dat_desde_fh = #4/1/2024 9:00:00 AM#
-        Assert.Equal(1, samm_logica.Programacion.f_int_validarHorario(l_obj, 6, "T1", False))
+        Assert.Equal(1, samm_logica.Programacion.f_int_validarHorario(l_obj, samm_logica.Programacion.c_int_tipoReporteTecnico, "T1", False))
         l_obj.a_dat_desde_fh = #4/1/2024 10:00:00 AM#
-        Assert.Equal(0, samm_logica.Programacion.f_int_validarHorario(l_obj, 6, "T1", False))
+        Assert.Equal(0, samm_logica.Programacion.f_int_validarHorario(l_obj, samm_logica.Programacion.c_int_tipoReporteTecnico, "T1", False))
 
         l_obj.a_int_id_usuario = 502
         l_obj.a_dat_desde_fh = #4/1/2024 9:00:00 AM#
-        Assert.Equal(0, samm_logica.Programacion.f_int_validarHorario(l_obj, 6, "T1", False))
+        Assert.Equal(0, samm_logica.Programacion.f_int_validarHorario(l_obj, samm_logica.Programacion.c_int_tipoReporteTecnico, "T1", False))
 
         l_obj.a_int_id_usuario = 503
-        Assert.Equal(0, samm_logica.Programacion.f_int_validarHorario(l_obj, 6, "T1", False))
-        Assert.Equal(1, samm_logica.Programacion.f_int_validarHorario(l_obj, 6, "T1", True))
+        Assert.Equal(0, samm_logica.Programacion.f_int_validarHorario(l_obj, samm_logica.Programacion.c_int_tipoReporteTecnico, "T1", False))
+        Assert.Equal(1, samm_logica.Programacion.f_int_validarHorario(l_obj, samm_logica.Programacion.c_int_tipoReporteTecnico, "T1", True))
     End Sub
 
     ' Técnicos, una actividad del grupo GRPPRB y una OT; devuelve {ot, actividad}.

@@ -311,7 +311,7 @@ Public Class Sitio
     End Sub
 
     Private Sub s_esperar_host()
-        Dim l_dtt_limite As DateTime = DateTime.Now.AddSeconds(180)
+        Dim l_dat_limite As DateTime = DateTime.Now.AddSeconds(180)
         Do
             If m_prc_host.HasExited Then Throw New Exception("./run serve ended: " & m_sb_salida.ToString())
             Try
@@ -324,7 +324,7 @@ Public Class Sitio
                 Return
             Catch ex As WebException
             End Try
-            If DateTime.Now > l_dtt_limite Then
+            If DateTime.Now > l_dat_limite Then
                 Dispose()
                 Throw New Exception("the site did not answer at " & Url & ": " & m_sb_salida.ToString())
             End If
