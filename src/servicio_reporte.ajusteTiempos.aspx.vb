@@ -286,23 +286,23 @@ Partial Public Class interfaces_servicio_reporte
 
             'seguimiento de cual grilla
             'permitir ajustar tiempo segun tiempo total del reporte
-            For Each fila_1 As GridViewRow In grd_tiempos.Rows
-                Dim lbl_actividad_1 As Label = fila_1.FindControl("lbl_actividad")
+            For Each fila_grilla As GridViewRow In grd_tiempos.Rows
+                Dim lbl_actividad_1 As Label = fila_grilla.FindControl("lbl_actividad")
 
 
-                For Each fila_2 As DataRow In a_dtt_actividades.Rows
+                For Each fila_actividad As DataRow In a_dtt_actividades.Rows
 
                     'traer la posicion de esa actividad y relacionarla con su duracion - encontraar su posicion y traer e ajustar los hermanos pre y post
 
-                    If lbl_actividad_1.Text.Equals(fila_2("actividad")) Then
+                    If lbl_actividad_1.Text.Equals(fila_actividad("actividad")) Then
 
-                        Dim text_box1 = CType(fila_1.FindControl("txt_duracion"), TextBox)
+                        Dim txt_tiempo = CType(fila_grilla.FindControl("txt_duracion"), TextBox)
                         Dim l_dbl_duracion As Double
 
                         ' Rounding to 3 decimals keeps small floating-point differences from
                         ' display round-trips from counting as an edit. Empty or non-numeric text
                         ' is no edit: the row keeps its stored duration.
-                        If Double.TryParse(text_box1.Text, l_dbl_duracion) AndAlso Math.Round(fila_2("duracion"), 3) <> Math.Round(l_dbl_duracion, 3) Then
+                        If Double.TryParse(txt_tiempo.Text, l_dbl_duracion) AndAlso Math.Round(fila_actividad("duracion"), 3) <> Math.Round(l_dbl_duracion, 3) Then
 
                             If l_dbl_duracion < 0 Then
                                 lbl_tiemposMsg.InnerHtml = web.f_str_textoDesdeArchivoRecurso("res_mensajes", "tiempoMensaje")
@@ -316,19 +316,19 @@ Partial Public Class interfaces_servicio_reporte
                             ' Only the first changed value found in this pass is applied; any
                             ' later differences keep their stored values.
                             If validarPrimercambio = False Then
-                                fila_2("duracion") = text_box1.Text
+                                fila_actividad("duracion") = txt_tiempo.Text
                             Else
-                                fila_2("duracion") = fila_2("duracion")
+                                fila_actividad("duracion") = fila_actividad("duracion")
                             End If
 
 
                             ' The row starts at the running cursor. For example, a 3-hour duration
                             ' starting at 08:00 ends at 11:00.
-                            fila_2("hora_inicio") = String.Format("{0:00}", (t_hora_reporte.Hour)) + ":" + String.Format("{0:00}", (t_hora_reporte.Minute))
+                            fila_actividad("hora_inicio") = String.Format("{0:00}", (t_hora_reporte.Hour)) + ":" + String.Format("{0:00}", (t_hora_reporte.Minute))
 
 
-                            t_date_finActividadAntes = t_hora_reporte.AddHours(fila_2("duracion"))
-                            fila_2("hora_fin") = String.Format("{0:00}", (t_date_finActividadAntes.Hour)) + ":" + String.Format("{0:00}", (t_date_finActividadAntes.Minute))
+                            t_date_finActividadAntes = t_hora_reporte.AddHours(fila_actividad("duracion"))
+                            fila_actividad("hora_fin") = String.Format("{0:00}", (t_date_finActividadAntes.Hour)) + ":" + String.Format("{0:00}", (t_date_finActividadAntes.Minute))
 
 
                             t_hora_reporte = t_date_finActividadAntes
@@ -359,35 +359,35 @@ Partial Public Class interfaces_servicio_reporte
 
 
 
-                            text_box1 = CType(fila_1.FindControl("txt_horaFinActividad"), TextBox)
-                            If fila_2("hora_fin") <> text_box1.Text Then
+                            txt_tiempo = CType(fila_grilla.FindControl("txt_horaFinActividad"), TextBox)
+                            If fila_actividad("hora_fin") <> txt_tiempo.Text Then
 
 
                                 ' Zero-padded "HH:mm" strings compare correctly as text. An end
                                 ' before the previous row's end, or a first-row end before the
                                 ' report start, is rejected. The stored end is then kept but still
                                 ' recomputed below.
-                                If i > 0 AndAlso a_dtt_actividades.Rows(i - 1)("hora_fin") > text_box1.Text Then
-                                    fila_2("hora_fin") = fila_2("hora_fin")
+                                If i > 0 AndAlso a_dtt_actividades.Rows(i - 1)("hora_fin") > txt_tiempo.Text Then
+                                    fila_actividad("hora_fin") = fila_actividad("hora_fin")
                                     lbl_tiemposMsg.Visible = True
                                     lbl_tiemposMsg.InnerHtml = "Este cambio es ilogico"
-                                ElseIf i = 0 AndAlso CType(text_box1.Text, DateTime) < t_hora_reporte Then
-                                    fila_2("hora_fin") = fila_2("hora_fin")
+                                ElseIf i = 0 AndAlso CType(txt_tiempo.Text, DateTime) < t_hora_reporte Then
+                                    fila_actividad("hora_fin") = fila_actividad("hora_fin")
                                     lbl_tiemposMsg.Visible = True
                                     lbl_tiemposMsg.InnerHtml = "Este cambio es ilogico"
                                 Else
                                     If validarPrimercambio = False Then
-                                        fila_2("hora_fin") = text_box1.Text
+                                        fila_actividad("hora_fin") = txt_tiempo.Text
                                     Else
-                                        fila_2("hora_fin") = fila_2("hora_fin")
+                                        fila_actividad("hora_fin") = fila_actividad("hora_fin")
                                     End If
 
 
                                 End If
 
 
-                                fila_2("duracion") = f_dbl_duracionactividadesDigitada(fila_2("hora_inicio"), fila_2("hora_fin"))
-                                t_date_finActividadAntes = t_hora_reporte.AddHours(fila_2("duracion"))
+                                fila_actividad("duracion") = f_dbl_duracionactividadesDigitada(fila_actividad("hora_inicio"), fila_actividad("hora_fin"))
+                                t_date_finActividadAntes = t_hora_reporte.AddHours(fila_actividad("duracion"))
                                 t_hora_reporte = t_date_finActividadAntes
                                 If i < Me.a_dtt_actividades.Rows.Count - 1 Then
                                     a_dtt_actividades.Rows(i + 1)("hora_inicio") = String.Format("{0:00}", (t_hora_reporte.Hour)) + ":" + String.Format("{0:00}", (t_hora_reporte.Minute))
@@ -402,32 +402,32 @@ Partial Public Class interfaces_servicio_reporte
 
 
                                 'COMPROBACION DE QUE CAMBIÓ LA HORA INICIO
-                                text_box1 = CType(fila_1.FindControl("txt_horaInicioActividad"), TextBox)
+                                txt_tiempo = CType(fila_grilla.FindControl("txt_horaInicioActividad"), TextBox)
 
                                 ' The first row's start is fixed at the report start, so start
                                 ' edits are only taken from the second row on.
-                                If fila_2("hora_inicio") <> text_box1.Text And i > 0 Then
+                                If fila_actividad("hora_inicio") <> txt_tiempo.Text And i > 0 Then
 
-                                    If a_dtt_actividades.Rows(i - 1)("hora_inicio") > text_box1.Text Then
-                                        fila_2("hora_inicio") = fila_2("hora_inicio")
+                                    If a_dtt_actividades.Rows(i - 1)("hora_inicio") > txt_tiempo.Text Then
+                                        fila_actividad("hora_inicio") = fila_actividad("hora_inicio")
                                         lbl_tiemposMsg.Visible = True
                                         lbl_tiemposMsg.InnerHtml = "Este cambio es ilogico"
                                     Else
                                         If validarPrimercambio = False Then
-                                            fila_2("hora_inicio") = text_box1.Text
+                                            fila_actividad("hora_inicio") = txt_tiempo.Text
                                         Else
-                                            fila_2("hora_inicio") = fila_2("hora_inicio")
+                                            fila_actividad("hora_inicio") = fila_actividad("hora_inicio")
                                         End If
                                     End If
 
-                                    fila_2("duracion") = f_dbl_duracionactividadesDigitada(fila_2("hora_inicio"), fila_2("hora_fin"))
+                                    fila_actividad("duracion") = f_dbl_duracionactividadesDigitada(fila_actividad("hora_inicio"), fila_actividad("hora_fin"))
 
 
                                     ' A zero duration places the end at the new start, and the
                                     ' next row is chained from there.
-                                    If fila_2("duracion") = 0 Then
-                                        fila_2("hora_fin") = String.Format("{0:00}", DateTime.Parse(text_box1.Text).AddHours(0).Hour) + ":" + String.Format("{0:00}", DateTime.Parse(text_box1.Text).AddHours(0).Minute)
-                                        t_hora_reporte = CType(fila_2("hora_fin"), DateTime)
+                                    If fila_actividad("duracion") = 0 Then
+                                        fila_actividad("hora_fin") = String.Format("{0:00}", DateTime.Parse(txt_tiempo.Text).AddHours(0).Hour) + ":" + String.Format("{0:00}", DateTime.Parse(txt_tiempo.Text).AddHours(0).Minute)
+                                        t_hora_reporte = CType(fila_actividad("hora_fin"), DateTime)
                                         If i < Me.a_dtt_actividades.Rows.Count - 1 Then
                                             a_dtt_actividades.Rows(i + 1)("hora_inicio") = String.Format("{0:00}", (t_hora_reporte.Hour)) + ":" + String.Format("{0:00}", (t_hora_reporte.Minute))
 
@@ -438,16 +438,16 @@ Partial Public Class interfaces_servicio_reporte
                                         End If
                                     Else
 
-                                        fila_2("hora_fin") = fila_2("hora_fin")
+                                        fila_actividad("hora_fin") = fila_actividad("hora_fin")
                                     End If
 
 
 
-                                    t_hora_reporte = CType(fila_2("hora_fin"), DateTime)
+                                    t_hora_reporte = CType(fila_actividad("hora_fin"), DateTime)
 
                                     ' The previous row's end follows this start so that
                                     ' consecutive rows stay contiguous.
-                                    a_dtt_actividades.Rows(i - 1)("hora_fin") = fila_2("hora_inicio")
+                                    a_dtt_actividades.Rows(i - 1)("hora_fin") = fila_actividad("hora_inicio")
                                     a_dtt_actividades.Rows(i - 1)("duracion") = f_dbl_duracionactividadesDigitada(a_dtt_actividades.Rows(i - 1)("hora_inicio"), a_dtt_actividades.Rows(i - 1)("hora_fin"))
                                     validarPrimercambio = True
                                     t_bol_primercambio = True
@@ -456,7 +456,7 @@ Partial Public Class interfaces_servicio_reporte
                                 Else
                                     ' In an unchanged row the cursor advances to its stored end,
                                     ' so later edited rows chain from it.
-                                    t_hora_reporte = CType(fila_2("hora_fin"), DateTime)
+                                    t_hora_reporte = CType(fila_actividad("hora_fin"), DateTime)
                                 End If
                             End If
                         End If
@@ -470,28 +470,28 @@ Partial Public Class interfaces_servicio_reporte
 
             ' traer momento del primer cambio y comparar diferencia entre horas validar
 
-            For Each fila_2 As DataRow In a_dtt_actividades.Rows
+            For Each fila_actividad As DataRow In a_dtt_actividades.Rows
 
                 ' Every row is checked against the report range as times of day. Only the first
                 ' problem is reported, and the recalculated values are kept and shown even when a
                 ' check fails.
-                If DateTime.Parse(fila_2("hora_inicio")) < DateTime.Parse(txt_horaInicio.Text) Then
+                If DateTime.Parse(fila_actividad("hora_inicio")) < DateTime.Parse(txt_horaInicio.Text) Then
                     lbl_tiemposMsg.Visible = True
                     lbl_tiemposMsg.InnerHtml = "No pueden existir horarios fuera del rango del reporte"
                     Exit For
-                ElseIf DateTime.Parse(fila_2("hora_inicio")) > DateTime.Parse(txt_horaFin.Text) Then
+                ElseIf DateTime.Parse(fila_actividad("hora_inicio")) > DateTime.Parse(txt_horaFin.Text) Then
                     lbl_tiemposMsg.Visible = True
                     lbl_tiemposMsg.InnerHtml = "No pueden existir horarios fuera del rango del reporte"
                     Exit For
-                ElseIf DateTime.Parse(fila_2("hora_fin")) < DateTime.Parse(txt_horaInicio.Text) Then
+                ElseIf DateTime.Parse(fila_actividad("hora_fin")) < DateTime.Parse(txt_horaInicio.Text) Then
                     lbl_tiemposMsg.Visible = True
                     lbl_tiemposMsg.InnerHtml = "No pueden existir horarios fuera del rango del reporte"
                     Exit For
-                ElseIf DateTime.Parse(fila_2("hora_fin")) > DateTime.Parse(txt_horaFin.Text) Then
+                ElseIf DateTime.Parse(fila_actividad("hora_fin")) > DateTime.Parse(txt_horaFin.Text) Then
                     lbl_tiemposMsg.Visible = True
                     lbl_tiemposMsg.InnerHtml = "No pueden existir horarios fuera del rango del reporte"
                     Exit For
-                ElseIf fila_2("duracion") < 0 Then
+                ElseIf fila_actividad("duracion") < 0 Then
                     lbl_tiemposMsg.Visible = True
                     lbl_tiemposMsg.InnerHtml = "No se puede realizar este cambio porque lleva a un estado incoherente de horarios"
                     Exit For
