@@ -75,9 +75,9 @@ Partial Public Class interfaces_servicio_reporte
             msg = f_str_guardarSecciones(idReporte, documentos.Item(0))
         End If
 
-        ' A creation or section error is shown and the page stays; otherwise it returns to the
-        ' calendar when idProgramacion is above 0.
-        If msg <> "" Then
+        ' When no report was created, the reply is shown and the page stays; once it is created, it
+        ' returns to the calendar when idProgramacion is above 0.
+        If msg <> "" AndAlso idReporte = 0 Then
             msg_Error.Visible = True
             msg_Error.InnerHtml = msg
         ElseIf CType(Me.Request.QueryString.Item("idProgramacion"), Double) > 0 Then
@@ -167,10 +167,10 @@ Partial Public Class interfaces_servicio_reporte
         ' nothing after it runs.
         s_colocarTiempoCantidadAuxiliar()
 
-        ' A creation or section error is shown and the page stays. Otherwise the mob value sends
-        ' the user to the mobile order page, and any other value, or none, goes to the desktop
-        ' order document.
-        If msg <> "" Then
+        ' When no report was created, the reply is shown and the page stays. Once it is created, the
+        ' mob value sends the user to the mobile order page, and any other value, or none, goes to
+        ' the desktop order document.
+        If msg <> "" AndAlso idReporte = 0 Then
             msg_Error.Visible = True
             msg_Error.InnerHtml = msg
         ElseIf Me.Request.QueryString.Item("type") = "mob" Then

@@ -139,13 +139,13 @@ Public Class ChequeoPruebas
         m_sit.Enviar("lnk_guardar", l_dic)
         Assert.Null(m_sit.Redireccion)
         Assert.Contains("<li>Lista de chequeo</li>", m_sit.f_str_error())
-        ' no list chosen: signing or saving creates the report and tells to choose one
+        ' no list chosen: signing creates the report and tells to choose one; saving stores one report and goes on to the order
         f_str_elegir("0")
         m_sit.Enviar("lnk_firmar", l_dic)
         Assert.Contains("Seleccione una lista de chequeo.", m_sit.f_str_error())
-        m_sit.Enviar("lnk_guardar", m_sit.f_dic_guardar(10))
-        Assert.Null(m_sit.Redireccion)
-        Assert.Contains("Seleccione una lista de chequeo.", m_sit.f_str_error())
+        Dim l_int_reportes As Integer = CInt(Sitio.f_str_sql("select count(*) from ort_reporteTecnico;"))
+        m_sit.s_guardar(10)
+        Assert.Equal(l_int_reportes + 1, CInt(Sitio.f_str_sql("select count(*) from ort_reporteTecnico;")))
         m_sit.Abrir(c_str_pagina & "?idot=1")
         Assert.Contains("Prueba de arranque", f_str_control("drp_chequeo"))
     End Sub
